@@ -1,6 +1,7 @@
 Imports System.IO
 Imports System.Reflection
 Imports System.Security.Cryptography
+Partial Public Class MailManager
 ''' <summary>
 ''' Holds assemblies loaded from embedded resources, keyed by full name, so the resolve handler can
 ''' hand them back.
@@ -87,4 +88,5 @@ Public Class EmbeddedAssembly
         End If
         Return Nothing
     End Function
+End Class
 End Class

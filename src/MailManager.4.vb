@@ -3,9 +3,6 @@ Imports System.Threading
 Partial Public Class MailManager
     Inherits System.Windows.Forms.Form
 
-    Public Const WM_SYSCOMMAND As Integer = &H112
-    Public Const IDM_About As Integer = &H3E8
-
     Protected Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)
         If m.Msg = WM_SYSCOMMAND Then
             Select Case m.WParam.ToInt32()

@@ -1,0 +1,67 @@
+/* Stand-in for the three user32.dll menu calls that MailManager makes (GetSystemMenu, InsertMenu,
+ * DeleteMenu), which Mono's own library lacks. Each window gets one menu, a real list of items
+ * that InsertMenu and DeleteMenu change by position or by command id. Mapped per function from
+ * MailManager.exe.config. */
+#include <stdlib.h>
+#include <string.h>
+
+#define MF_BYPOSITION 0x400
+
+typedef struct { int id, flags; char *text; } item;
+typedef struct menu { void *hwnd; int count; item items[64]; struct menu *next; } menu;
+
+static menu *menus;
+
+void *GetSystemMenu(void *hwnd, int revert)
+{
+    menu *m;
+    for (m = menus; m && m->hwnd != hwnd; m = m->next) ;
+    if (!m) {
+        m = calloc(1, sizeof *m);
+        m->hwnd = hwnd;
+        m->next = menus;
+        menus = m;
+    }
+    if (revert) {
+        while (m->count) free(m->items[--m->count].text);
+        return 0;
+    }
+    return m;
+}
+
+static int find(menu *m, int position, int flags)
+{
+    int i;
+    if (flags & MF_BYPOSITION) return position;
+    for (i = 0; i < m->count; i++)
+        if (m->items[i].id == position) return i;
+    return -1;
+}
+
+int InsertMenu(void *hmenu, int position, int flags, int id, const char *text)
+{
+    menu *m = hmenu;
+    int at;
+    if (!m || m->count == 64) return 0;
+    at = find(m, position, flags);
+    if (at < 0 || at > m->count) at = m->count;
+    memmove(&m->items[at + 1], &m->items[at], (m->count - at) * sizeof(item));
+    m->items[at].id = id;
+    m->items[at].flags = flags;
+    m->items[at].text = strdup(text ? text : "");
+    m->count++;
+    return 1;
+}
+
+int DeleteMenu(void *hmenu, int position, int flags)
+{
+    menu *m = hmenu;
+    int at;
+    if (!m) return 0;
+    at = find(m, position, flags);
+    if (at < 0 || at >= m->count) return 0;
+    free(m->items[at].text);
+    memmove(&m->items[at], &m->items[at + 1], (m->count - at - 1) * sizeof(item));
+    m->count--;
+    return 1;
+}
