@@ -231,12 +231,12 @@ Partial Public Class MailManager
                 ServiceToolStripMenuItem.Enabled = False
                 OldMessage = StatusLabel.Text
             Catch ex As Exception
-                ' On failure, the actual service state is read through WMI. If no "TekSMTP"
+                ' On failure, the actual service state is read through WMI. If no "BeltaraSMTP"
                 ' service exists, the exception message is shown instead.
                 Dim TempStr As String = ""
                 Using SearchTekSMTP As New ManagementClass("Win32_Service")
                     For Each instance As ManagementObject In SearchTekSMTP.GetInstances()
-                        If instance.GetPropertyValue("Name").ToString() = "TekSMTP" Then
+                        If instance.GetPropertyValue("Name").ToString() = "BeltaraSMTP" Then
                             ' Win32_Service reports states such as "Running" or "Stopped". They
                             ' are shown lowercased.
                             TempStr = "TekSMTP Service is " & instance.GetPropertyValue("State").ToString.ToLowerInvariant()
@@ -372,7 +372,7 @@ Partial Public Class MailManager
                 ' SMTPPorts is assigned before the port check, so it keeps the new value even when
                 ' saving stops here.
                 SMTPPorts = SMTPListenPortsList.Items(0)
-                UsedBy = SocketUsed("TCP", "0.0.0.0", SMTPPorts, "TekSMTP")
+                UsedBy = SocketUsed("TCP", "0.0.0.0", SMTPPorts, "BeltaraSMTP")
                 If UsedBy <> "" Then
                     StatusLabel.Text = "Selected SMTP port " & SMTPPorts & " is being used by " & UsedBy & ". Choose another port."
                     Exit Sub
@@ -382,7 +382,7 @@ Partial Public Class MailManager
                 ' before it.
                 SMTPPorts = ""
                 For Each item In SMTPListenPortsList.Items
-                    UsedBy = SocketUsed("TCP", "0.0.0.0", item, "TekSMTP")
+                    UsedBy = SocketUsed("TCP", "0.0.0.0", item, "BeltaraSMTP")
                     If UsedBy <> "" Then
                         StatusLabel.Text = "Selected SMTP port " & item & " is being used by " & UsedBy & ". Choose another port."
                         Exit Sub
@@ -415,7 +415,7 @@ Partial Public Class MailManager
 
         ' A non-empty result names the process holding the port, and the save stops before the
         ' domain and other fields change.
-        UsedBy = SocketUsed("TCP", "0.0.0.0", POP3Port, "TekSMTP")
+        UsedBy = SocketUsed("TCP", "0.0.0.0", POP3Port, "BeltaraSMTP")
         If UsedBy <> "" Then
             StatusLabel.Text = "Selected POP3 port " & POP3Port & " is being used by " & UsedBy & ". Choose another port."
             Exit Sub

@@ -384,7 +384,7 @@ Partial Public Class MailManager
                 Dim errMsg As String = ""
                 Using _Management_Class As New System.Management.ManagementClass("Win32_Service")
                     For Each _ManagementService As System.Management.ManagementObject In _Management_Class.GetInstances
-                        If _ManagementService.GetPropertyValue("Name").ToString = "TekSMTP" Then
+                        If _ManagementService.GetPropertyValue("Name").ToString = "BeltaraSMTP" Then
                             errMsg = "TekSMTP Service is " & _ManagementService.GetPropertyValue("State").ToString.ToLowerInvariant
                             Exit For
                         End If

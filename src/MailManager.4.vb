@@ -26,7 +26,7 @@ Partial Public Class MailManager
                         Dim s As String = ""
                         Using o As New System.Management.ManagementClass("Win32_Service")
                             For Each Y As System.Management.ManagementObject In o.GetInstances()
-                                If Y.GetPropertyValue("Name").ToString = "NorvoTor" Then
+                                If Y.GetPropertyValue("Name").ToString = "BeltaraSMTP" Then
                                     s = "NorvoTor Service is " & Y.GetPropertyValue("State").ToString.ToLowerInvariant
                                     Exit For
                                 End If

@@ -38,6 +38,9 @@ Partial Public Class MailManager
         ' ==========================================================
         GetIPList()
         FormHandle = Me
+        udplistener = New Sockets.UdpClient(New IPEndPoint(IPAddress.Loopback, 0))
+        UDPListenerThread = New Thread(AddressOf ListenUDP) With {.IsBackground = True}
+        UDPListenerThread.Start()
 
         ' ==========================================================
         ' ======== Showing Splash Screen ===========================
@@ -58,7 +61,7 @@ Partial Public Class MailManager
         ' ==========================================================
         ' ======== Checking TekSMTP Database =======================
         ' ==========================================================
-        If IO.File.Exists(My.Application.Info.DirectoryPath & "\TekSMTP.db3") = False Then
+        If IO.File.Exists(My.Application.Info.DirectoryPath & "\BeltaraSMTP.db3") = False Then
             ' Exceptions leave isConn_Str_Initialized unchanged. Every later database step checks
             ' that flag.
             Try
@@ -292,62 +295,7 @@ Partial Public Class MailManager
             End Using
         End If
 
-        ' ==========================================================
-        ' ======== Initiating basic form properties ================
-        ' ==========================================================
-
-        LoggingLevel.Text = ReverseLoggingLevels(Logging.ToString)
-        SMTPDomainEntry.Text = SMTPDomain
-        LoggingLevel.Text = ReverseLoggingLevels(Logging.ToString)
-        AuthRequiredCheck.Checked = RequestSMTPAuthentication
-
-        SPFCheckList.Text = [Enum].GetName(GetType(SPFCheckLevel), SPFCheck)
-        ProperHELOCheckCheck.Checked = ProperHELOCheck
-        RetentionDurationEntry.Value = RetentionDuration
-        POP3PortEntry.Text = POP3Port
-        SMTPProxyEntry.Text = SMTPProxy
-
-        If SMTPDelivery = 0 Then
-            DNSLookup.Checked = True
-            SMTPProxyEntry.Enabled = False
-        Else
-            Proxy.Checked = True
-        End If
-
-        DiscoveryEnabled.Checked = DiscoveryMode
-        DiscoveryEndsEntry.Value = DiscoveryEnds
-
-        ' With no certificate, TLS is forced off and its checkbox disabled, whatever the saved
-        ' setting says.
-        If ServerCert.Items.Count = 0 Then
-            ServerCert.Items.Add("No certificate found")
-            ServerCert.Text = "No certificate found"
-            TLSEnabled = False
-            TLSEnabledCheck.Enabled = False
-        Else
-            TLSEnabledCheck.Checked = TLSEnabled
-        End If
-
-        ' A ";"-separated value is split into ports. Entries that are not integers are skipped and
-        ' duplicates are listed once, so "25;abc;25;587" gives 25 and 587.
-        If SMTPPorts.Contains(";") Then
-            Dim PortNumber As Integer
-            For Each PortEntry As String In SMTPPorts.Split(";")
-                If Integer.TryParse(PortEntry, PortNumber) Then
-                    If Not SMTPListenPortsList.Items.Contains(PortNumber) Then
-                        SMTPListenPortsList.Items.Add(PortNumber)
-                    End If
-                End If
-            Next
-        Else
-            Dim SinglePort As Integer
-            ' A single value that does not parse falls back to 25. An empty setting gives 25.
-            If Integer.TryParse(SMTPPorts, SinglePort) = False Then
-                SinglePort = 25
-            End If
-
-            SMTPListenPortsList.Items.Add(SinglePort)
-        End If
+        ShowSettings()
 
         ' ==========================================================
         ' ======== Setting firewall rules ==========================
@@ -457,7 +405,7 @@ Partial Public Class MailManager
             Dim ServiceFound As Boolean = False
 
             For Each SVC As ManagementObject In MyService.GetInstances
-                If SVC.GetPropertyValue("Name").ToString = "TekSMTP" Then
+                If SVC.GetPropertyValue("Name").ToString = "BeltaraSMTP" Then
                     If SVC.GetPropertyValue("State").ToString = "Running" Then
                         MyNewNTForm.makeon()
 
@@ -586,6 +534,79 @@ Partial Public Class MailManager
         GetCounters(False)
         Me.BringToFront()
 
+        ' This reset runs last, after every control is filled, so the form opens with nothing
+        ' pending to apply or save.
+        RevertSettings.Enabled = False
+        ApplyButton.Enabled = False
+        SaveSettings.Enabled = False
+        RestartRequired = False
+        SettingsSaved = True
+        StartCompleted = True
+
+    End Sub
+
+    ''' <summary>
+    ''' Fills the settings controls from the settings fields, at load and when Revert is clicked.
+    ''' </summary>
+    Private Sub ShowSettings()
+        ' ==========================================================
+        ' ======== Initiating basic form properties ================
+        ' ==========================================================
+
+        LoggingLevel.Text = ReverseLoggingLevels(Logging.ToString)
+        SMTPDomainEntry.Text = SMTPDomain
+        LoggingLevel.Text = ReverseLoggingLevels(Logging.ToString)
+        AuthRequiredCheck.Checked = RequestSMTPAuthentication
+
+        SPFCheckList.Text = [Enum].GetName(GetType(SPFCheckLevel), SPFCheck)
+        ProperHELOCheckCheck.Checked = ProperHELOCheck
+        RetentionDurationEntry.Value = RetentionDuration
+        POP3PortEntry.Text = POP3Port
+        SMTPProxyEntry.Text = SMTPProxy
+
+        If SMTPDelivery = 0 Then
+            DNSLookup.Checked = True
+            SMTPProxyEntry.Enabled = False
+        Else
+            Proxy.Checked = True
+        End If
+
+        DiscoveryEnabled.Checked = DiscoveryMode
+        DiscoveryEndsEntry.Value = DiscoveryEnds
+
+        ' With no certificate, TLS is forced off and its checkbox disabled, whatever the saved
+        ' setting says.
+        If ServerCert.Items.Count = 0 Then
+            ServerCert.Items.Add("No certificate found")
+            ServerCert.Text = "No certificate found"
+            TLSEnabled = False
+            TLSEnabledCheck.Enabled = False
+        Else
+            TLSEnabledCheck.Checked = TLSEnabled
+        End If
+
+        ' A ";"-separated value is split into ports. Entries that are not integers are skipped and
+        ' duplicates are listed once, so "25;abc;25;587" gives 25 and 587.
+        SMTPListenPortsList.Items.Clear()
+        If SMTPPorts.Contains(";") Then
+            Dim PortNumber As Integer
+            For Each PortEntry As String In SMTPPorts.Split(";")
+                If Integer.TryParse(PortEntry, PortNumber) Then
+                    If Not SMTPListenPortsList.Items.Contains(PortNumber) Then
+                        SMTPListenPortsList.Items.Add(PortNumber)
+                    End If
+                End If
+            Next
+        Else
+            Dim SinglePort As Integer
+            ' A single value that does not parse falls back to 25. An empty setting gives 25.
+            If Integer.TryParse(SMTPPorts, SinglePort) = False Then
+                SinglePort = 25
+            End If
+
+            SMTPListenPortsList.Items.Add(SinglePort)
+        End If
+
         ' ==========================================================
         ' ======== Enable Blacklisting Components ==================
         ' ==========================================================
@@ -613,16 +634,37 @@ Partial Public Class MailManager
         QuarantinePeriodEntry.Text = QuarantinePeriod
         FailureCountEntry.Value = FailureCount
         FailurePeriodEntry.Text = FailurePeriod
+    End Sub
 
-        ' This reset runs last, after every control is filled, so the form opens with nothing
-        ' pending to apply or save.
+    ''' <summary>
+    ''' Restores the settings controls and the DNSBL list to the saved settings, with nothing left
+    ''' pending to apply or save.
+    ''' </summary>
+    Private Sub RevertSettings_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RevertSettings.Click
+        Read_Settings()
+        ShowSettings()
+        DNSBLList.Items.Clear()
+        PopulateDNSBLList()
         RevertSettings.Enabled = False
         ApplyButton.Enabled = False
         SaveSettings.Enabled = False
-        RestartRequired = False
         SettingsSaved = True
-        StartCompleted = True
+    End Sub
 
+    ''' <summary>
+    ''' Receives the service's status messages on udplistener and hands each one, with FormHandle,
+    ''' to a new UDPReceiver, until Exiting2 sets StopListenerThread and closes the listener.
+    ''' </summary>
+    Private Sub ListenUDP()
+        Dim RemoteEndPoint As New IPEndPoint(IPAddress.Any, 0)
+        Do Until StopListenerThread
+            Try
+                Dim Message As String = Encoding.UTF8.GetString(udplistener.Receive(RemoteEndPoint))
+                Dim Receiver As New UDPReceiver(New ReceivedMessage With {.Message = Message, .FormHandle = FormHandle})
+                Receiver.ProcessMessage()
+            Catch
+            End Try
+        Loop
     End Sub
 #End Region
 End Class

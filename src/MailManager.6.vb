@@ -43,7 +43,7 @@ Partial Public Class MailManager
                     ' example, "TekSMTP Service is stopped" instead of the raw exception text.
                     Using mc As New ManagementClass("Win32_Service")
                         For Each mo As ManagementObject In mc.GetInstances()
-                            If mo.GetPropertyValue("Name").ToString = "TekSMTP" Then
+                            If mo.GetPropertyValue("Name").ToString = "BeltaraSMTP" Then
                                 Reason = "TekSMTP Service is " & mo.GetPropertyValue("State").ToString.ToLowerInvariant
                                 Exit For
                             End If

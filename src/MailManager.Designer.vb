@@ -1664,7 +1664,7 @@ Partial Class MailManager
         '
         'ServiceController
         '
-        Me.ServiceController.ServiceName = "TekSMTP"
+        Me.ServiceController.ServiceName = "BeltaraSMTP"
         '
         'CheckBox1
         '
