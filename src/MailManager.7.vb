@@ -16,7 +16,7 @@ Partial Public Class MailManager
             TLSEnabled = sGetINI(sINIFile, "SMTP", "TLSEnabled", 0, True)
             SPFCheck = sGetINI(sINIFile, "SMTP", "SPFCheck", 0, True)
             ProperHELOCheck = sGetINI(sINIFile, "SMTP", "ProperHELOCheck", 0, True)
-            RetentionDuration = sGetINI(sINIFile, "SMTP", "RetentionDuration ", 60, True)
+            RetentionDuration = sGetINI(sINIFile, "SMTP", "RetentionDuration", 60, True)
             DiscoveryMode = sGetINI(sINIFile, "SMTP", "DiscoveryMode", 0, True)
             SMTPDelivery = sGetINI(sINIFile, "SMTP", "SMTPDelivery", 0, True)
             SMTPProxy = sGetINI(sINIFile, "SMTP", "SMTPProxy", "", False)
@@ -136,8 +136,8 @@ Partial Public Class MailManager
     End Function
 
     Private Function sGetINI(ByVal INIFile As String, ByVal Section As String, ByVal Key As String, ByVal sDefault As String, ByVal Numeric As Boolean) As String
-        ' The whole file is read again on every call and split on CRLF only.
-        Dim sr As New StreamReader(INIFile), MyList() As String = Regex.Split(sr.ReadToEnd, "\r\n"), rx As New Regex("="), Output As String = sDefault, SectionFound As Boolean = False
+        ' The whole file is read again on every call and split into lines, CRLF or LF.
+        Dim sr As New StreamReader(INIFile), MyList() As String = Regex.Split(sr.ReadToEnd, "\r?\n"), rx As New Regex("="), Output As String = sDefault, SectionFound As Boolean = False
         Section = Section.ToLowerInvariant
         Key = Key.ToLowerInvariant
         sr.Close()

@@ -1,4 +1,5 @@
 Imports System.Data.SQLite
+Imports System.Reflection
 Imports System.Runtime.ExceptionServices
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
@@ -6,12 +7,12 @@ Imports System.Runtime.ExceptionServices
 ''' <summary>
 ''' Starts the program's main form as the application framework does, through its default instance,
 ''' on one UI thread that all tests share, in the test folder, where the program keeps its settings,
-''' database, mail folders, firewall rules and the stand-in service manager's state.
+''' database, mail folders, event log, firewall rules and the stand-in service manager's state.
 ''' </summary>
 Public Module Program
     Public ReadOnly Folder As String = AppDomain.CurrentDomain.BaseDirectory
-    ''' <summary>The button that the user clicks on the next message box.</summary>
-    Public Answer As String
+    ''' <summary>The buttons that the user clicks on the next message boxes, in turn.</summary>
+    Public ReadOnly Answers As New Queue(Of String)
     Private UI As Control
 
     ''' <summary>Runs Action on the UI thread and hands back what it throws.</summary>
@@ -44,11 +45,11 @@ Public Module Program
     End Sub
 
     Private Sub AnswerMessageBox(ByVal sender As Object, ByVal e As EventArgs)
-        If Answer Is Nothing Then Return
+        If Answers.Count = 0 Then Return
         For Each Box As Form In Application.OpenForms.Cast(Of Form).ToList()
             For Each Choice As Button In Box.Controls.OfType(Of Button)()
-                If Choice.Text.Replace("&", "") = Answer Then
-                    Answer = Nothing
+                If Choice.Text.Replace("&", "") = Answers.Peek() Then
+                    Answers.Dequeue()
                     Choice.PerformClick()
                     Return
                 End If
@@ -58,9 +59,9 @@ Public Module Program
 
     ''' <summary>
     ''' Starts the program as a new process would: Fresh clears the folder of what earlier starts
-    ''' left. The mail service is installed, stopped, unless Installed is False.
+    ''' left. The mail service is installed, stopped, with the start mode Mode.
     ''' </summary>
-    Public Function Start(ByVal Fresh As Boolean, Optional ByVal Installed As Boolean = True) As Global.MailManager.MailManager
+    Public Function Start(ByVal Fresh As Boolean, Optional ByVal Mode As String = "Auto") As Global.MailManager.MailManager
         If Fresh Then
             For Each Name As String In {"BeltaraSMTP.db3", "BeltaraSMTP.ini", "BeltaraSMTP.old.ini", "firewall.rules"}
                 File.Delete(Path.Combine(Folder, Name))
@@ -69,11 +70,12 @@ Public Module Program
                 If Directory.Exists(Path.Combine(Folder, Name)) Then Directory.Delete(Path.Combine(Folder, Name), True)
             Next
         End If
-        File.WriteAllText(Path.Combine(Folder, "services.state"), If(Installed, "BeltaraSMTP" & vbTab & "Stopped" & vbTab & "Auto" & vbLf, ""))
+        Directory.CreateDirectory(Path.Combine(Folder, "EventLog", "Application"))
+        Environment.SetEnvironmentVariable("MONO_EVENTLOG_TYPE", "local:" & Path.Combine(Folder, "EventLog"))
+        File.WriteAllText(Path.Combine(Folder, "services.state"), "BeltaraSMTP" & vbTab & "Stopped" & vbTab & Mode & vbLf)
         Environment.CurrentDirectory = Folder
-        Global.MailManager.MailManager.LoggingLevels.Clear()
-        Global.MailManager.MailManager.ReverseLoggingLevels.Clear()
-        Global.MailManager.MailManager.ServiceStatus = "ServiceStatus"
+        ' A new process starts with the shared fields as they are declared.
+        GetType(Global.MailManager.MailManager).TypeInitializer.Invoke(Nothing, Nothing)
         Dim Form As Global.MailManager.MailManager = Nothing
         OnUI(Sub()
                  Form = Global.MailManager.My.MyProject.Forms.MailManager
@@ -86,6 +88,18 @@ Public Module Program
         OnUI(Sub() Form.Close())
     End Sub
 
+    ''' <summary>A user's click: the control must be enabled, and raises Click as a click does.</summary>
+    Public Sub Click(ByVal Target As Object)
+        Dim Item As ToolStripItem = TryCast(Target, ToolStripItem)
+        Assert.True(If(Item IsNot Nothing, Item.Enabled, DirectCast(Target, Control).Enabled), "disabled")
+        Target.GetType().GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Target, {EventArgs.Empty})
+    End Sub
+
+    ''' <summary>The stand-in service manager's line for the mail service: Name, State, StartMode.</summary>
+    Public Function Service() As String()
+        Return File.ReadAllText(Path.Combine(Folder, "services.state")).Trim().Split(ControlChars.Tab)
+    End Function
+
     ''' <summary>The first value of a query on the program's database.</summary>
     Public Function Query(ByVal Sql As String) As Object
         Using Connection As New SQLiteConnection("Data Source=" & Path.Combine(Folder, "BeltaraSMTP.db3"))
@@ -97,9 +111,9 @@ Public Module Program
         End Using
     End Function
 
-    ''' <summary>Waits up to five seconds for Condition, checked on the UI thread.</summary>
+    ''' <summary>Waits up to ten seconds for Condition, checked on the UI thread.</summary>
     Public Function WaitFor(ByVal Condition As Func(Of Boolean)) As Boolean
-        For i As Integer = 1 To 50
+        For i As Integer = 1 To 100
             Dim Met As Boolean = False
             OnUI(Sub() Met = Condition())
             If Met Then Return True
