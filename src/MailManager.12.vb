@@ -662,7 +662,9 @@ Partial Public Class MailManager
                 For Each filePath As String In My.Computer.FileSystem.GetFiles(MailBoxDirectory, FileIO.SearchOption.SearchAllSubDirectories, "*.*")
                     ' DeletePermanently bypasses the Recycle Bin. OnlyErrorDialogs can still show
                     ' a modal dialog when a file cannot be deleted.
-                    My.Computer.FileSystem.DeleteFile(filePath, UIOption.OnlyErrorDialogs, RecycleOption.DeletePermanently)
+                    ' Called on FileIO.FileSystem, since Mono's My.Computer.FileSystem.DeleteFile with these
+                    ' options deletes a directory of that name instead.
+                    FileIO.FileSystem.DeleteFile(filePath, UIOption.OnlyErrorDialogs, RecycleOption.DeletePermanently)
                 Next
                 StatusLabel.Text = "Mailboxes are cleared."
             Catch ex As Exception

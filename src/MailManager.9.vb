@@ -454,9 +454,9 @@ Partial Public Class MailManager
                                                 SQLiteComm2.Parameters.AddWithValue("@Domain", SelectedDomain)
                                                 Using SQLiteCommReader As SQLiteDataReader = SQLiteComm2.ExecuteReader
                                                     While SQLiteCommReader.Read()
-                                                        ' Each mailbox folder is the application directory
-                                                        ' plus \Mailboxes\ plus the full user name.
-                                                        clearFolder(My.Application.Info.DirectoryPath & "\Mailboxes\" & Trim(SQLiteCommReader.Item(0)))
+                                                        ' Each mailbox folder is MailBoxDirectory plus the
+                                                        ' full user name.
+                                                        clearFolder(MailBoxDirectory & "\" & Trim(SQLiteCommReader.Item(0)))
                                                     End While
 
                                                 End Using
@@ -493,7 +493,7 @@ Partial Public Class MailManager
                                                         SQLiteComm1.CommandText = "SELECT UserName from Users where Domain=@Domain"
                                                         Using SQLiteCommReader As SQLiteDataReader = SQLiteComm1.ExecuteReader
                                                             While SQLiteCommReader.Read()
-                                                                clearFolder(My.Application.Info.DirectoryPath & "\Mailboxes\" & Trim(SQLiteCommReader.Item(0)))
+                                                                clearFolder(MailBoxDirectory & "\" & Trim(SQLiteCommReader.Item(0)))
                                                             End While
 
                                                         End Using
