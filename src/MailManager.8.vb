@@ -197,9 +197,10 @@ Partial Public Class MailManager
 
     ''' <summary>
     ''' Port and certificate changes also set RestartRequired. SettingsChangedN handles the changes
-    ''' that do not need a restart.
+    ''' that do not need a restart. A drop-down list's choice is handled by SelectedIndexChanged as
+    ''' well, since Mono raises no TextChanged for it.
     ''' </summary>
-    Private Sub SettingsChangedR(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SMTPPortEntry.TextChanged, ServerCert.TextChanged, POP3PortEntry.TextChanged
+    Private Sub SettingsChangedR(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SMTPPortEntry.TextChanged, ServerCert.TextChanged, ServerCert.SelectedIndexChanged, POP3PortEntry.TextChanged
 
         ' Setting Text to the same trimmed value does not raise TextChanged again, so this handler
         ' does not loop.
@@ -212,7 +213,7 @@ Partial Public Class MailManager
         SettingsSaved = False
         StatusLabel.Text = "Click Apply or Save to make settings change active"
     End Sub
-    Private Sub SettingsChangedN(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LoggingLevel.TextChanged, StartupMode.TextChanged, AuthRequiredCheck.CheckedChanged, DiscoveryEndsEntry.ValueChanged, RetentionDurationEntry.ValueChanged, FailureCountEntry.ValueChanged, QuarantinePeriodEntry.TextChanged, FailurePeriodEntry.TextChanged, ProperHELOCheckCheck.CheckedChanged, SPFCheckList.TextChanged
+    Private Sub SettingsChangedN(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LoggingLevel.TextChanged, LoggingLevel.SelectedIndexChanged, StartupMode.TextChanged, StartupMode.SelectedIndexChanged, AuthRequiredCheck.CheckedChanged, DiscoveryEndsEntry.ValueChanged, RetentionDurationEntry.ValueChanged, FailureCountEntry.ValueChanged, QuarantinePeriodEntry.TextChanged, FailurePeriodEntry.TextChanged, ProperHELOCheckCheck.CheckedChanged, SPFCheckList.TextChanged, SPFCheckList.SelectedIndexChanged
 
         QuarantinePeriodEntry.Text = QuarantinePeriodEntry.Text.Trim
         FailurePeriodEntry.Text = FailurePeriodEntry.Text.Trim
@@ -331,7 +332,7 @@ Partial Public Class MailManager
     ''' <summary>
     ''' A domain change marks settings unsaved but does not set RestartRequired or the status text.
     ''' </summary>
-    Private Sub SMTPDomainEntryChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SMTPDomainEntry.TextChanged
+    Private Sub SMTPDomainEntryChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SMTPDomainEntry.TextChanged, SMTPDomainEntry.SelectedIndexChanged
         SaveSettings.Enabled = True
         RevertSettings.Enabled = True
         SettingsSaved = False
