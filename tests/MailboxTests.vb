@@ -14,18 +14,23 @@ Public Class MailboxTests
         Next
     End Sub
 
+    ''' <summary>Adds the domain example.org and a mailbox in it, selected with its properties in the grid.</summary>
+    Private Shared Function AddMailbox(ByVal Form As Global.MailManager.MailManager, ByVal User As String) As Global.MailManager.MailManager.MailboxProperty
+        Form.EditDomainTxt.Text = "example.org"
+        Click(Form.Domain_Add)
+        SelectOnly(Form.DomainList, "example.org")
+        Form.EditUserTxt.Text = User
+        Click(Form.User_Add)
+        Return DirectCast(Form.MailboxGrid.SelectedObject, Global.MailManager.MailManager.MailboxProperty)
+    End Function
+
     <Fact>
     Public Sub MailboxesAreAddedEditedCopiedAndDeletedWithTheirDomains()
         Dim Form = Program.Start(True)
         Try
             OnUI(Sub()
-                     Form.EditDomainTxt.Text = "example.org"
-                     Click(Form.Domain_Add)
-                     SelectOnly(Form.DomainList, "example.org")
-                     Form.EditUserTxt.Text = "alice"
-                     Click(Form.User_Add)
+                     Dim Mailbox = AddMailbox(Form, "alice")
                      Assert.Equal("alice@example.org", Form.SelectedUser)
-                     Dim Mailbox = DirectCast(Form.MailboxGrid.SelectedObject, Global.MailManager.MailManager.MailboxProperty)
                      Mailbox.Password = "secret"
                      Mailbox.FullName = "Alice"
                      Mailbox.Quota = 5000
@@ -101,12 +106,7 @@ Public Class MailboxTests
         Dim Form = Program.Start(True)
         Try
             OnUI(Sub()
-                     Form.EditDomainTxt.Text = "example.org"
-                     Click(Form.Domain_Add)
-                     SelectOnly(Form.DomainList, "example.org")
-                     Form.EditUserTxt.Text = "carol"
-                     Click(Form.User_Add)
-                     Dim Mailbox = DirectCast(Form.MailboxGrid.SelectedObject, Global.MailManager.MailManager.MailboxProperty)
+                     Dim Mailbox = AddMailbox(Form, "carol")
                      Mailbox.FullName = "Carol"
                      Edited(Form)
                      Assert.Equal("Enter a valid password for this mailbox.", Form.StatusLabel.Text)
