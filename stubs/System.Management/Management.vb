@@ -13,12 +13,6 @@ Namespace System.Management
         Public Property NamespacePath As String = "root\CIMV2"
         Public Property RelativePath As String = ""
 
-        Public Sub New()
-        End Sub
-
-        Public Sub New(ByVal path As String)
-            RelativePath = path
-        End Sub
     End Class
 
     Public Class ManagementBaseObject
@@ -31,13 +25,10 @@ Namespace System.Management
             Return Properties(propertyName)
         End Function
 
-        Default Public Property Item(ByVal propertyName As String) As Object
+        Default Public ReadOnly Property Item(ByVal propertyName As String) As Object
             Get
                 Return GetPropertyValue(propertyName)
             End Get
-            Set(ByVal value As Object)
-                Properties(propertyName) = value
-            End Set
         End Property
     End Class
 
@@ -128,34 +119,12 @@ Namespace System.Management
     End Class
 
     Public Class ManagementObjectCollection
-        Implements ICollection, IEnumerable, IDisposable
+        Implements IEnumerable, IDisposable
 
         Private Items As List(Of ManagementBaseObject)
 
         Friend Sub New(ByVal Found As List(Of ManagementBaseObject))
             Items = Found
-        End Sub
-
-        Public ReadOnly Property Count As Integer Implements ICollection.Count
-            Get
-                Return Items.Count
-            End Get
-        End Property
-
-        Public ReadOnly Property IsSynchronized As Boolean Implements ICollection.IsSynchronized
-            Get
-                Return False
-            End Get
-        End Property
-
-        Public ReadOnly Property SyncRoot As Object Implements ICollection.SyncRoot
-            Get
-                Return Me
-            End Get
-        End Property
-
-        Public Sub CopyTo(ByVal array As Array, ByVal index As Integer) Implements ICollection.CopyTo
-            DirectCast(Items, ICollection).CopyTo(array, index)
         End Sub
 
         Public Function GetEnumerator() As ManagementObjectEnumerator
