@@ -32,7 +32,7 @@ Partial Public Class MailManager
         _IPort = 0
         Try
             ' Non-numeric text throws here and the Catch runs with _IPort still 0. The range check
-            ' below then turns that 0 into 25.
+            ' below then turns that 0 into 110.
             POP3Port = POP3PortEntry.Text
             Int16.TryParse(CStr(POP3Port), Globalization.NumberStyles.Integer, Nothing, _IPort)
         Catch
@@ -42,7 +42,7 @@ Partial Public Class MailManager
 
         ' Ports of 0 or less and of 65535 or more are reset.
         If POP3Port <= 0 Or POP3Port >= 65535 Then
-            POP3Port = 25
+            POP3Port = 110
             POP3PortEntry.Text = POP3Port
         End If
 
@@ -336,9 +336,9 @@ Partial Public Class MailManager
                         ' other than "Yes" counts as 0.
                         _SQLLite_Command.Parameters.AddWithValue("@KeepCopy", If(CopyMailbox.KeepCopy = "Yes", 1, 0))
                         _SQLLite_Command.Parameters.AddWithValue("@Enabled", If(CopyMailbox.Enabled = "Yes", 1, 0))
-                        ' If the current list already shows the copied key, the row is updated.
+                        ' If the current list already shows the name written, the row is updated.
                         ' Otherwise a new row is inserted, and only the insert needs @Domain.
-                        If UserList.Items.ContainsKey(pasteKey.Key.ToString) Then
+                        If UserList.Items.ContainsKey(_SQLLite_Command.Parameters("@UserName").Value) Then
                             _SQLLite_Command.CommandText = "UPDATE Users Set Password = @Password,  Fullname = @FullName,  Description = @Description, Quota = @Quota, Forward = @Forward, KeepCopy = @KeepCopy, Enabled = @Enabled where UserName = @UserName"
                             _SQLLite_Command.ExecuteNonQuery()
                         Else

@@ -643,6 +643,7 @@ Partial Public Class MailManager
     Private Sub RevertSettings_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RevertSettings.Click
         Read_Settings()
         ShowSettings()
+        If ServiceInstalled Then GetStartupMode()
         DNSBLList.Items.Clear()
         PopulateDNSBLList()
         RevertSettings.Enabled = False

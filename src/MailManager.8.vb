@@ -504,7 +504,7 @@ Partial Public Class MailManager
     Private Sub Exiting1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExitToolStripMenuItem.Click
         If Not SettingsSaved Then
             If MessageBox.Show("Setting changes not saved." + vbCrLf + "Save changes?", "Save changes?", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
-                SaveSettingsSub()
+                SaveSettings_Click(sender, e)
             End If
         End If
         StatusLabel.Text = "Shutting down BeltaraSMTP Manager..."
@@ -518,6 +518,8 @@ Partial Public Class MailManager
     ''' </summary>
     Private Sub Exiting2(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Try
+            StopListenerThread = True
+            udplistener.Close()
             DNSClient.Close()
             Timer.Stop()
             MyNewNTForm.Close()

@@ -26,15 +26,15 @@ Partial Public Class MailManager
                     ' The status text also carries the licence mode. "commercial" is tested first,
                     ' so a message containing both words counts as commercial.
                     If Message.Contains("commercial") Then
-                        ' The tab is added only when exactly 5 tabs are present, so a repeated
+                        ' The tab is added only when exactly 3 tabs are present, so a repeated
                         ' "commercial" message does not add it twice.
-                        If MailManager.MainTab.TabPages.Count = 5 Then MailManager.MainTab.TabPages.Add(MyQuarantineTab)
+                        If MailManager.MainTab.TabPages.Count = 3 Then MailManager.MainTab.TabPages.Add(MyQuarantineTab)
                         Freeware = False
                     Else
                         ' The Freeware flag makes the removal run only on a change into freeware
                         ' mode, not on every freeware message.
                         If Message.Contains("freeware") AndAlso Not Freeware Then
-                            If MailManager.MainTab.TabPages.Count = 5 Then MailManager.MainTab.TabPages.Remove(MailManager.MainTab.TabPages.Item(4))
+                            If MailManager.MainTab.TabPages.Count = 4 Then MailManager.MainTab.TabPages.Remove(MailManager.MainTab.TabPages.Item(3))
                             Freeware = True
                         End If
                     End If
@@ -151,16 +151,17 @@ Partial Public Class MailManager
                         Update_UserList()
                         Dim mb As Mailbox = getmailbox(SelectedUser)
                         If Not mb.Equals(Nothing) Then MailboxGrid.SelectedObject = New MailboxProperty(mb.Password, mb.FullName, mb.Description, mb.Quota, mb.Forward, mb.KeepCopy, mb.Enabled)
-                    Else
-                        StatusLabel.Text = "User '" & EditUserTxt.Text & "' exists..."
                     End If
                     ' SelectedUser is rebuilt with the same stripping used for the insert, so it
                     ' matches the key of the stored row and of the list item.
+                    UserList.SelectedItems.Clear()
                     SelectedUser = EditUserTxt.Text.Replace("'", "").Replace(";", "") & "@" & SelectedDomain
                     ' This requires a UserList item whose Name is the full address. The indexer
                     ' returns Nothing when no item has that key.
                     UserList.Items(SelectedUser).Selected = True
                     UserList.Items(SelectedUser).EnsureVisible()
+                    ' Set after the selection, whose handler writes its own status text.
+                    If IsDoubled Then StatusLabel.Text = "User '" & EditUserTxt.Text & "' exists..."
                 End Try
             End Using
         Else
@@ -318,8 +319,8 @@ Partial Public Class MailManager
                                         ' Clearing the parameters on every pass keeps exactly one
                                         ' @UserName bound to the current item.
                                         SQLiteComm1.Parameters.Clear()
-                                        ' The item's displayed text is used as the UserName key.
-                                        SQLiteComm1.Parameters.AddWithValue("@UserName", lv.SubItems(0).Text)
+                                        ' The item's Name holds the full address, the UserName key.
+                                        SQLiteComm1.Parameters.AddWithValue("@UserName", lv.Name)
                                         SQLiteComm1.ExecuteNonQuery()
                                     Next
 

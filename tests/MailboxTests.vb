@@ -73,6 +73,38 @@ Public Class MailboxTests
     End Sub
 
     <Fact>
+    Public Sub PastingOverAMailboxUpdatesItAndDeleteRemovesEverySelectedMailbox()
+        Dim Form = Program.Start(True)
+        Try
+            Answers.Enqueue("Yes")
+            OnUI(Sub()
+                     Dim Mailbox = AddMailbox(Form, "alice")
+                     Mailbox.Password = "secret"
+                     Edited(Form)
+                     Click(Form.CopyToolStripMenuItem)
+                     Form.EditDomainTxt.Text = "example.net"
+                     Click(Form.Domain_Add)
+                     SelectOnly(Form.DomainList, "example.net")
+                     For Each User As String In {"alice", "bob"}
+                         Form.EditUserTxt.Text = User
+                         Click(Form.User_Add)
+                     Next
+                     Click(Form.PasteToolStripMenuItem)
+                     Assert.Equal(2, Form.UserList.Items.Count)
+                     Assert.Equal("secret", Query("Select Password From Users where UserName = 'alice@example.net'"))
+                     For Each Item As ListViewItem In Form.UserList.Items
+                         Item.Selected = True
+                     Next
+                     Click(Form.DeleteToolStripMenuItem)
+                     Assert.Equal(0, Form.UserList.Items.Count)
+                 End Sub)
+            Assert.Equal(0L, Query("Select Count(*) From Users where Domain = 'example.net'"))
+        Finally
+            Program.Close(Form)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub BlankAndDuplicateNamesAreRefused()
         Dim Form = Program.Start(True)
         Try
@@ -90,9 +122,12 @@ Public Class MailboxTests
                      Assert.Equal("Blank User or Domain name", Form.StatusLabel.Text)
                      Form.EditUserTxt.Text = "bob"
                      Click(Form.User_Add)
+                     Form.EditUserTxt.Text = "carol"
+                     Click(Form.User_Add)
                      Form.EditUserTxt.Text = "bob"
                      Click(Form.User_Add)
                      Assert.Equal("User 'bob' exists...", Form.StatusLabel.Text)
+                     Assert.Equal({"bob@example.org"}, Form.UserList.SelectedItems.Cast(Of ListViewItem).Select(Function(Item) Item.Name))
                  End Sub)
             Assert.Equal(1L, Query("Select Count(*) From Domains where Domain = 'example.org'"))
             Assert.Equal(1L, Query("Select Count(*) From Users where UserName = 'bob@example.org'"))

@@ -92,9 +92,11 @@ Public Class ServiceTests
                      Form.ShowServiceStatus()
                      Form.POP3PortEntry.Text = "1111"
                      Click(Form.SaveSettings)
+                     Form.POP3PortEntry.Text = "abc"
                      Click(Form.ApplyButton)
                  End Sub)
             Assert.Equal("Running", Service()(1))
+            Assert.Contains("TekSMTP (POP3)" & vbTab & "TCP" & vbTab & "110" & vbLf, Rules())
         Finally
             Program.Close(Form)
         End Try

@@ -30,6 +30,22 @@ Public Class SettingsTests
     End Sub
 
     <Fact>
+    Public Sub ExitSavesTheChangesWhenTheUserSaysYes()
+        Dim Form = Program.Start(True)
+        Try
+            Answers.Enqueue("Yes")
+            OnUI(Sub()
+                     Form.SMTPPortEntry.Text = "587"
+                     Click(Form.SMTPListenPortAdd)
+                     Click(Form.ExitToolStripMenuItem)
+                 End Sub)
+            Assert.Contains("SMTPPorts=25;587", File.ReadAllText(Path.Combine(Folder, "BeltaraSMTP.ini")))
+        Finally
+            Program.Close(Form)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ListenPortsAreAddedAndRemovedButInvalidOnesRefusedAndTheLastKept()
         Dim Form = Program.Start(True)
         Try

@@ -57,9 +57,11 @@ Public Class StartTests
         Try
             OnUI(Sub()
                      Form.RetentionDurationEntry.Value = 120
+                     Form.StartupMode.SelectedItem = "Disabled"
                      Form.DNSBLList.Items("SORBS").Remove()
                      Click(Form.RevertSettings)
                      Assert.Equal(60D, Form.RetentionDurationEntry.Value)
+                     Assert.Equal("Automatic", Form.StartupMode.Text)
                      Assert.True(Form.DNSBLList.Items.ContainsKey("SORBS"))
                      Assert.Equal(4, Form.DNSBLList.Items.Count)
                      Assert.False(Form.SaveSettings.Enabled Or Form.RevertSettings.Enabled Or Form.ApplyButton.Enabled)
@@ -74,14 +76,33 @@ Public Class StartTests
     Public Sub AStatusMessageFromTheServiceShowsInTheStatusBar()
         Dim Form = Program.Start(True)
         Try
-            Using Sender As New UdpClient()
-                Dim Message() As Byte = Encoding.UTF8.GetBytes("StatusLabel" & vbCrLf & "Queue flushed")
-                Sender.Send(Message, Message.Length, DirectCast(Global.MailManager.MailManager.udplistener.Client.LocalEndPoint, IPEndPoint))
-            End Using
+            Send("Queue flushed")
             Assert.True(WaitFor(Function() Form.StatusLabel.Text = "Queue flushed"))
         Finally
             Program.Close(Form)
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub TheServicesLicenceModeShowsOrHidesTheQuarantineTab()
+        Dim Form = Program.Start(True)
+        Try
+            Send("Running in commercial mode")
+            Assert.True(WaitFor(Function() Form.MainTab.TabPages.Contains(Form.QuarantineTab)))
+            Send("Running in commercial mode")
+            Send("Running in freeware mode")
+            Assert.True(WaitFor(Function() Form.MainTab.TabPages.Count = 3 AndAlso Not Form.MainTab.TabPages.Contains(Form.QuarantineTab)))
+        Finally
+            Program.Close(Form)
+        End Try
+    End Sub
+
+    ''' <summary>Sends a status text to the program's listener, as the mail service does.</summary>
+    Private Shared Sub Send(ByVal Text As String)
+        Using Sender As New UdpClient()
+            Dim Message() As Byte = Encoding.UTF8.GetBytes("StatusLabel" & vbCrLf & Text)
+            Sender.Send(Message, Message.Length, DirectCast(Global.MailManager.MailManager.udplistener.Client.LocalEndPoint, IPEndPoint))
+        End Using
     End Sub
 
 End Class

@@ -1,7 +1,7 @@
 /* Stand-in for the three user32.dll menu calls that MailManager makes (GetSystemMenu, InsertMenu,
  * DeleteMenu), which Mono's own library lacks. Each window gets one menu, a real list of items
- * that InsertMenu and DeleteMenu change by position or by command id. Mapped per function from
- * MailManager.exe.config. */
+ * that starts as a Windows system menu and that InsertMenu and DeleteMenu change by position or by
+ * command id. Mapped per function from MailManager.exe.config. */
 #include <stdlib.h>
 #include <string.h>
 
@@ -11,6 +11,12 @@ typedef struct { int id, flags; char *text; } item;
 typedef struct menu { void *hwnd; int count; item items[64]; struct menu *next; } menu;
 
 static menu *menus;
+
+/* The items that a Windows system menu holds before a program changes it. */
+static const item standard[] = {
+    {0xF120, 0, "&Restore"}, {0xF010, 0, "&Move"}, {0xF000, 0, "&Size"}, {0xF020, 0, "Mi&nimize"},
+    {0xF030, 0, "Ma&ximize"}, {0, 0x800, ""}, {0xF060, 0, "&Close"}
+};
 
 void *GetSystemMenu(void *hwnd, int revert)
 {
@@ -22,11 +28,14 @@ void *GetSystemMenu(void *hwnd, int revert)
         m->next = menus;
         menus = m;
     }
-    if (revert) {
+    if (revert || !m->count) {
         while (m->count) free(m->items[--m->count].text);
-        return 0;
+        for (; m->count < 7; m->count++) {
+            m->items[m->count] = standard[m->count];
+            m->items[m->count].text = strdup(standard[m->count].text);
+        }
     }
-    return m;
+    return revert ? 0 : m;
 }
 
 static int find(menu *m, int position, int flags)
