@@ -1607,22 +1607,22 @@ Partial Class MailManager
         '
         'ColumnHeader6
         '
-        Me.ColumnHeader6.Text = "EventIndex"
-        Me.ColumnHeader6.Width = 0
+        Me.ColumnHeader6.Text = "Host"
+        Me.ColumnHeader6.Width = 100
         '
         'ColumnHeader7
         '
-        Me.ColumnHeader7.Text = "Date"
+        Me.ColumnHeader7.Text = "DNSBL"
         Me.ColumnHeader7.Width = 70
         '
         'ColumnHeader8
         '
-        Me.ColumnHeader8.Text = "Time"
-        Me.ColumnHeader8.Width = 67
+        Me.ColumnHeader8.Text = "Date"
+        Me.ColumnHeader8.Width = 80
         '
         'ColumnHeader9
         '
-        Me.ColumnHeader9.Text = "Type"
+        Me.ColumnHeader9.Text = "Time"
         Me.ColumnHeader9.Width = 67
         '
         'ColumnHeader10
