@@ -257,9 +257,7 @@ Partial Public Class MailManager
                                     NewItem.Text = pHost
                                     NewItem.SubItems.Add(DNSBL)
                                     NewItem.SubItems.Add(Format(pDate, "dd.MM.yyyy"))
-                                    ' hh is the 12-hour clock with no AM/PM marker, so 14:05:09
-                                    ' shows as "02:05.09".
-                                    NewItem.SubItems.Add(Format(pDate, "hh:mm.ss"))
+                                    NewItem.SubItems.Add(Format(pDate, "HH:mm.ss"))
                                     QuarantineList.Items.Add(NewItem)
                                 End While
                             End If

@@ -189,7 +189,7 @@ Public Class MailboxTests
                      Assert.False(Form.MainTab.TabPages.Contains(Form.QuarantineTab))
                      Click(Form.RefreshQuarantineList)
                      Dim Entry As ListViewItem = Form.QuarantineList.Items("203.0.113.9")
-                     Assert.Equal({"203.0.113.9", "SORBS", "07.03.2026", "02:05.09"}, Entry.SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(Part) Part.Text))
+                     Assert.Equal({"203.0.113.9", "SORBS", "07.03.2026", "14:05.09"}, Entry.SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(Part) Part.Text))
                  End Sub)
         Finally
             Program.Close(Form)
