@@ -61,7 +61,7 @@ Partial Public Class MailManager
             ' XPMode uses the older "netsh firewall" syntax, which removes an opening by port
             ' instead of by rule name.
             If XPMode Then
-                Shell("netsh firewall delete portopening protocol=TCP port=" & POP3Port, AppWinStyle.Hide, True)
+                Shell("netsh firewall delete portopening protocol=TCP port=" & OldPOP3Port, AppWinStyle.Hide, True)
             Else
                 Shell("netsh advfirewall firewall delete rule name=""TekSMTP (POP3)""", AppWinStyle.Hide, True)
             End If
@@ -78,29 +78,36 @@ Partial Public Class MailManager
         End Try
 
         ' The firewall port list is built in reverse list order. For example, items 25, 587 and
-        ' 2525 give "2525,587,25".
-        Dim enumeratedPorts As String = SMTPListenPortsList.Items(0)
-        For i As Int32 = 1 To SMTPListenPortsList.Items.Count - 1
-            enumeratedPorts = SMTPListenPortsList.Items(i) & "," & enumeratedPorts
-        Next
+        ' 2525 give "2525,587,25". An empty list leaves the SMTP rule as it is, like SMTPPorts.
+        If SMTPListenPortsList.Items.Count > 0 Then
+            Dim enumeratedPorts As String = SMTPListenPortsList.Items(0)
+            For i As Int32 = 1 To SMTPListenPortsList.Items.Count - 1
+                enumeratedPorts = SMTPListenPortsList.Items(i) & "," & enumeratedPorts
+            Next
 
-        Try
-            If XPMode Then
-                Shell("netsh firewall delete portopening protocol=TCP port=" & enumeratedPorts, AppWinStyle.Hide, True)
-            Else
-                Shell("netsh advfirewall firewall delete rule name=""TekSMTP (SMTP)""", AppWinStyle.Hide, True)
-            End If
-        Catch
-        End Try
+            ' The older "netsh firewall" syntax takes one port a call.
+            Try
+                If XPMode Then
+                    For Each ListenPort As String In enumeratedPorts.Split(","c)
+                        Shell("netsh firewall delete portopening protocol=TCP port=" & ListenPort, AppWinStyle.Hide, True)
+                    Next
+                Else
+                    Shell("netsh advfirewall firewall delete rule name=""TekSMTP (SMTP)""", AppWinStyle.Hide, True)
+                End If
+            Catch
+            End Try
 
-        Try
-            If XPMode Then
-                Shell("netsh firewall add portopening name=""TekSMTP (SMTP)"" protocol=TCP port=" & enumeratedPorts & " mode=enable", AppWinStyle.Hide, True)
-            Else
-                Shell("netsh advfirewall firewall add rule name=""TekSMTP (SMTP)"" dir=in action=allow protocol=TCP localport=" & enumeratedPorts, AppWinStyle.Hide, True)
-            End If
-        Catch
-        End Try
+            Try
+                If XPMode Then
+                    For Each ListenPort As String In enumeratedPorts.Split(","c)
+                        Shell("netsh firewall add portopening name=""TekSMTP (SMTP)"" protocol=TCP port=" & ListenPort & " mode=enable", AppWinStyle.Hide, True)
+                    Next
+                Else
+                    Shell("netsh advfirewall firewall add rule name=""TekSMTP (SMTP)"" dir=in action=allow protocol=TCP localport=" & enumeratedPorts, AppWinStyle.Hide, True)
+                End If
+            Catch
+            End Try
+        End If
 
         DiscoveryMode = DiscoveryEnabled.Checked
         DiscoveryEnds = DiscoveryEndsEntry.Value
@@ -483,8 +490,10 @@ Partial Public Class MailManager
                     End Try
                 End While
             End Using
+            ShellCapture.WaitForExit()
         Catch
         End Try
+        ShellCapture.Dispose()
 
         If SocketList.ContainsKey(IPAddr & ":" & Prt & ":" & Procotol) Then
             Listener = SocketList.Item(IPAddr & ":" & Prt & ":" & Procotol)

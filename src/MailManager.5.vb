@@ -23,6 +23,7 @@ Partial Public Class MailManager
         If Process.GetProcessesByName(Process.GetCurrentProcess.ProcessName).Length > 1 Then
             MsgBox("Another administrative session detected for TekSMTP Manager." & vbCrLf & "Closing application.", , "TekSMTP Manager")
             Application.Exit()
+            Exit Sub
         End If
 
         Try
@@ -330,33 +331,41 @@ Partial Public Class MailManager
 
         End Try
 
-        Dim smtpListenPorts As String = SMTPListenPortsList.Items(0)
-        ' The ports are joined in reverse order. For example, items 25, 587 and 465 give
-        ' "465,587,25". This comma list is what netsh gets as its port value.
-        For counter = 1 To SMTPListenPortsList.Items.Count - 1
-            smtpListenPorts = SMTPListenPortsList.Items(counter) & "," & smtpListenPorts
-        Next
+        ' A settings value with no valid port leaves the list, and so the SMTP rule, empty.
+        If SMTPListenPortsList.Items.Count > 0 Then
+            Dim smtpListenPorts As String = SMTPListenPortsList.Items(0)
+            ' The ports are joined in reverse order. For example, items 25, 587 and 465 give
+            ' "465,587,25". This comma list is what advfirewall gets as its port value; the older
+            ' "netsh firewall" syntax takes one port a call.
+            For counter = 1 To SMTPListenPortsList.Items.Count - 1
+                smtpListenPorts = SMTPListenPortsList.Items(counter) & "," & smtpListenPorts
+            Next
 
-        Try
-            If XPMode = True Then
-                Shell("netsh firewall delete portopening protocol=TCP port=" & smtpListenPorts, AppWinStyle.Hide, True)
-            Else
-                Shell("netsh advfirewall firewall delete rule name=""" & "TekSMTP (SMTP)" & """", AppWinStyle.Hide, True)
-            End If
-        Catch
+            Try
+                If XPMode = True Then
+                    For Each ListenPort As String In smtpListenPorts.Split(","c)
+                        Shell("netsh firewall delete portopening protocol=TCP port=" & ListenPort, AppWinStyle.Hide, True)
+                    Next
+                Else
+                    Shell("netsh advfirewall firewall delete rule name=""" & "TekSMTP (SMTP)" & """", AppWinStyle.Hide, True)
+                End If
+            Catch
 
-        End Try
+            End Try
 
-        Try
-            If XPMode = True Then
-                Shell("netsh firewall add portopening name=""" & "TekSMTP (SMTP)" & """ protocol=TCP " & _
-                      "port=" & smtpListenPorts & " mode=enable", AppWinStyle.Hide, True)
-            Else
-                Shell("netsh advfirewall firewall add rule name=""" & "TekSMTP (SMTP)" & """ dir=in " & _
-                      "action=allow protocol=TCP localport=" & smtpListenPorts, AppWinStyle.Hide, True)
-            End If
-        Catch
-        End Try
+            Try
+                If XPMode = True Then
+                    For Each ListenPort As String In smtpListenPorts.Split(","c)
+                        Shell("netsh firewall add portopening name=""" & "TekSMTP (SMTP)" & """ protocol=TCP " & _
+                              "port=" & ListenPort & " mode=enable", AppWinStyle.Hide, True)
+                    Next
+                Else
+                    Shell("netsh advfirewall firewall add rule name=""" & "TekSMTP (SMTP)" & """ dir=in " & _
+                          "action=allow protocol=TCP localport=" & smtpListenPorts, AppWinStyle.Hide, True)
+                End If
+            Catch
+            End Try
+        End If
 
 
         ' ==========================================================

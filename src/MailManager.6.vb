@@ -275,10 +275,10 @@ Partial Public Class MailManager
             Try
                 Using Conn As New SQLiteConnection(Conn_Str.ToString)
                     Conn.Open()
-                    Using Comm As SQLiteCommand = Conn.CreateCommand
-                        ' Replaces the whole table with the list contents. There is no
-                        ' transaction, so an error partway leaves only the rows inserted before
-                        ' it, and the Catch hides the error.
+                    Using Comm As SQLiteCommand = Conn.CreateCommand, Transaction As SQLiteTransaction = Conn.BeginTransaction
+                        ' Replaces the whole table with the list contents, in one transaction: an
+                        ' error partway rolls it back and keeps the stored rows, and the Catch
+                        ' hands it on to the save.
                         Comm.CommandText = "Delete From DNSBL"
                         Comm.ExecuteNonQuery()
                         For Each item As ListViewItem In DNSBLList.Items
@@ -292,9 +292,11 @@ Partial Public Class MailManager
                             Comm.Parameters.AddWithValue("@Enabled", If(item.Checked, 1, 0))
                             Comm.ExecuteNonQuery()
                         Next
+                        Transaction.Commit()
                     End Using
                 End Using
             Catch
+                Throw
             End Try
         End If
     End Sub

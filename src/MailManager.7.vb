@@ -65,7 +65,7 @@ Partial Public Class MailManager
                 ' XPMode picks the legacy "netsh firewall" syntax. The legacy form deletes by
                 ' port, while advfirewall deletes by rule name.
                 If XPMode Then
-                    Shell("netsh firewall delete portopening protocol=TCP port=" & POP3Port, AppWinStyle.Hide, True)
+                    Shell("netsh firewall delete portopening protocol=TCP port=" & LastPort, AppWinStyle.Hide, True)
                 Else
                     Shell("netsh advfirewall firewall delete rule name=""BeltaraSMTP (POP3)""", AppWinStyle.Hide, True)
                 End If
@@ -81,31 +81,37 @@ Partial Public Class MailManager
                 End If
             Catch
             End Try
-            ' The list must hold at least one item. Items are joined in reverse, so "25", "587",
-            ' "465" become "465,587,25".
-            Dim s As String = SMTPListenPortsList.Items(0)
-            For i = 1 To SMTPListenPortsList.Items.Count - 1
-                s = SMTPListenPortsList.Items(i) & "," & s
-            Next
-            ' Only digits and commas may reach the netsh command line, so "25 (SMTP)" becomes
-            ' "25".
-            s = Regex.Replace(s, "[^0-9,]", "")
-            Try
-                If XPMode Then
-                    Shell("netsh firewall delete portopening protocol=TCP port=" & s, AppWinStyle.Hide, True)
-                Else
-                    Shell("netsh advfirewall firewall delete rule name=""BeltaraSMTP (SMTP)""", AppWinStyle.Hide, True)
-                End If
-            Catch
-            End Try
-            Try
-                If XPMode Then
-                    Shell("netsh firewall add portopening name=""BeltaraSMTP (SMTP)"" protocol=TCP port=" & s & " mode=enable", AppWinStyle.Hide, True)
-                Else
-                    Shell("netsh advfirewall firewall add rule name=""BeltaraSMTP (SMTP)"" dir=in action=allow protocol=TCP localport=" & s, AppWinStyle.Hide, True)
-                End If
-            Catch
-            End Try
+            ' The list is empty at Load, before ShowSettings fills it; the SMTP rule is then left
+            ' as it is. Items are joined in reverse, so "25", "587", "465" become "465,587,25".
+            If SMTPListenPortsList.Items.Count > 0 Then
+                Dim s As String = SMTPListenPortsList.Items(0)
+                For i = 1 To SMTPListenPortsList.Items.Count - 1
+                    s = SMTPListenPortsList.Items(i) & "," & s
+                Next
+                ' Only digits and commas may reach the netsh command line, so "25 (SMTP)" becomes
+                ' "25". The older "netsh firewall" syntax takes one port a call.
+                s = Regex.Replace(s, "[^0-9,]", "")
+                Try
+                    If XPMode Then
+                        For Each ListenPort As String In s.Split(","c)
+                            Shell("netsh firewall delete portopening protocol=TCP port=" & ListenPort, AppWinStyle.Hide, True)
+                        Next
+                    Else
+                        Shell("netsh advfirewall firewall delete rule name=""BeltaraSMTP (SMTP)""", AppWinStyle.Hide, True)
+                    End If
+                Catch
+                End Try
+                Try
+                    If XPMode Then
+                        For Each ListenPort As String In s.Split(","c)
+                            Shell("netsh firewall add portopening name=""BeltaraSMTP (SMTP)"" protocol=TCP port=" & ListenPort & " mode=enable", AppWinStyle.Hide, True)
+                        Next
+                    Else
+                        Shell("netsh advfirewall firewall add rule name=""BeltaraSMTP (SMTP)"" dir=in action=allow protocol=TCP localport=" & s, AppWinStyle.Hide, True)
+                    End If
+                Catch
+                End Try
+            End If
         End If
         Return 0
     End Function
@@ -147,6 +153,8 @@ Partial Public Class MailManager
                 ' ]" matches "server".
                 If Section = s.Replace("[", "").Replace("]", "").Replace(" ", "").ToLowerInvariant() Then SectionFound = True
             ElseIf SectionFound = True Then
+                ' The next section header ends the section, so its keys are not read as this one's.
+                If Regex.Match(s, "^\s*\[.*\]\s*$").Success Then Exit For
                 If s.Contains("=") Then
                     ' Keys are compared trimmed and in lower case. The first matching line after
                     ' the section header wins.

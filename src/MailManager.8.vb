@@ -129,12 +129,12 @@ Partial Public Class MailManager
     Private Sub GetEventlog()
         Dim ErrorMessage As String
         Dim LogCount As Integer = 0
+        Dim MyLog As New EventLog("Application", ".")
         Try
             Dim LogMessage As String = ""
             ' Group 2 is greedy: it takes everything from the character after the first "<" up to
             ' the last ">". If nothing matches, the message becomes empty.
             Dim RegExp As New Regex("(.<)(.+)(>.)")
-            Dim MyLog As New EventLog("Application", ".")
             Dim MyLogFiltered = From row In MyLog.Entries.Cast(Of Object)() Where DirectCast(row, EventLogEntry).Source = "BeltaraSMTP"
 
             Dim LogList As New List(Of ListViewItem)
@@ -191,6 +191,7 @@ Partial Public Class MailManager
             ErrorMessage = ex.Message
             FormHandle.BeginInvoke(New SetMessageCB(AddressOf SetMessage), ErrorMessage & " (Event Log)")
         End Try
+        MyLog.Dispose()
         ' Stays outside the Try so the flag is cleared after errors as well.
         ReadingLog = False
     End Sub
@@ -505,6 +506,8 @@ Partial Public Class MailManager
         If Not SettingsSaved Then
             If MessageBox.Show("Setting changes not saved." + vbCrLf + "Save changes?", "Save changes?", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
                 SaveSettings_Click(sender, e)
+                ' A save that fails keeps the window open, with its reason in the status bar.
+                If Not SettingsSaved Then Exit Sub
             End If
         End If
         StatusLabel.Text = "Shutting down BeltaraSMTP Manager..."
@@ -531,6 +534,7 @@ Partial Public Class MailManager
         Dim OldSettingsFile As String
         Dim SettingsFile As String = "BeltaraSMTP.ini"
         OldSettingsFile = "BeltaraSMTP.old.ini"
+        Dim SettingsWriter As StreamWriter = Nothing
         Try
             ' Keeps exactly one backup. An existing .old file is deleted first, because Rename
             ' fails when the target exists. If a later step fails, the previous settings survive
@@ -544,7 +548,7 @@ Partial Public Class MailManager
                 End If
             End If
             ' The relative path resolves against the current working directory.
-            Dim SettingsWriter As New StreamWriter(SettingsFile)
+            SettingsWriter = New StreamWriter(SettingsFile)
             Dim Params() As String
             Dim ServicePath As ManagementPath
             Dim Result As Object
@@ -608,6 +612,8 @@ Partial Public Class MailManager
             End If
             Wrapper = Nothing
         Catch
+            ' The file is released even when a write fails.
+            If SettingsWriter IsNot Nothing Then SettingsWriter.Close()
             Return False
         End Try
         Return True

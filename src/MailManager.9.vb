@@ -128,6 +128,7 @@ Partial Public Class MailManager
                 Dim SQLiteComm2 As SQLiteCommand = SQLiteConn1.CreateCommand
                 Dim SQLiteComm3 As SQLiteCommand = SQLiteConn1.CreateCommand
                 Dim IsDoubled As Boolean = False
+                Dim Failure As String = ""
                 SQLiteComm1.CommandTimeout = 5
                 SQLiteComm2.CommandTimeout = 5
                 SQLiteComm3.CommandTimeout = 5
@@ -142,9 +143,9 @@ Partial Public Class MailManager
                     If SQLiteComm1.ExecuteScalar > 0 Then IsDoubled = True
                     If Not IsDoubled Then SQLiteComm3.ExecuteNonQuery()
                 Catch ex As SQLiteException
-                    StatusLabel.Text = ex.Message.Replace(vbNewLine, " : ")
+                    Failure = ex.Message.Replace(vbNewLine, " : ")
                 Finally
-                    If Not IsDoubled Then
+                    If Not IsDoubled AndAlso Failure = "" Then
                         StatusLabel.Text = "User '" & EditUserTxt.Text & "' has been added. Configure check and reply attributes for the user."
                         SelectedUser = EditUserTxt.Text & "@" & SelectedDomain
                         UserDetails.Text = "User " & SelectedUser
@@ -156,12 +157,15 @@ Partial Public Class MailManager
                     ' matches the key of the stored row and of the list item.
                     UserList.SelectedItems.Clear()
                     SelectedUser = EditUserTxt.Text.Replace("'", "").Replace(";", "") & "@" & SelectedDomain
-                    ' This requires a UserList item whose Name is the full address. The indexer
-                    ' returns Nothing when no item has that key.
-                    UserList.Items(SelectedUser).Selected = True
-                    UserList.Items(SelectedUser).EnsureVisible()
+                    ' The UserList item's Name is the full address. A failed insert leaves no
+                    ' item with that key, and nothing is selected.
+                    If UserList.Items.ContainsKey(SelectedUser) Then
+                        UserList.Items(SelectedUser).Selected = True
+                        UserList.Items(SelectedUser).EnsureVisible()
+                    End If
                     ' Set after the selection, whose handler writes its own status text.
                     If IsDoubled Then StatusLabel.Text = "User '" & EditUserTxt.Text & "' exists..."
+                    If Failure <> "" Then StatusLabel.Text = Failure
                 End Try
             End Using
         Else
@@ -189,7 +193,7 @@ Partial Public Class MailManager
                 SQLiteConn1.Open()
                 Using SQLiteComm1 As SQLiteCommand = SQLiteConn1.CreateCommand
                     Using SQLiteComm2 As SQLiteCommand = SQLiteConn1.CreateCommand
-                        Dim IsDoubled As Boolean = False
+                        Dim IsDoubled As Boolean = False, Failed As Boolean = False
                         ' Any count above zero means the domain already exists, and the insert is
                         ' skipped.
                         SQLiteComm1.CommandText = "SELECT DISTINCT Count(*) from Domains where Domain=@Domain"
@@ -201,13 +205,14 @@ Partial Public Class MailManager
                             If Not IsDoubled Then SQLiteComm2.ExecuteReader()
                         Catch ex As SQLiteException
                             StatusLabel.Text = ex.Message.Replace(vbNewLine, " : ")
+                            Failed = True
                         Finally
-                            If Not IsDoubled Then
+                            If Not IsDoubled AndAlso Not Failed Then
                                 StatusLabel.Text = "Domain '" & EditDomainTxt.Text & "' has been added. Configure parameters for the domain."
                                 SelectedDomain = EditDomainTxt.Text
                                 Update_DomainList()
                                 Populate_DomainEntryList()
-                            Else
+                            ElseIf IsDoubled Then
                                 StatusLabel.Text = "Domain '" & EditDomainTxt.Text & "' exists..."
                             End If
                         End Try
@@ -255,9 +260,9 @@ Partial Public Class MailManager
                                 ' into view after the list is rebuilt.
                                 If STEMP = SelectedDomain Then
                                     DomainListViewItem.Selected = True
-                                    DomainListViewItem.EnsureVisible()
                                 End If
                                 DomainList.Items.Add(DomainListViewItem)
+                                If STEMP = SelectedDomain Then DomainListViewItem.EnsureVisible()
 
                             Loop
                         End Using
@@ -305,6 +310,7 @@ Partial Public Class MailManager
                                     SQLiteComm1.ExecuteNonQuery()
                                 Catch ex As SQLiteException
                                     StatusLabel.Text = ex.Message.Replace(vbNewLine, " : ")
+                                    Exit Sub
                                 End Try
                                 StatusLabel.Text = "User '" & SelectedUser & "' deleted..."
                                 UserList.Items.RemoveByKey(SelectedUser)
@@ -471,6 +477,7 @@ Partial Public Class MailManager
                                             SQLiteComm2.ExecuteReader()
                                         Catch ex As SQLiteException
                                             StatusLabel.Text = ex.Message.Replace(vbNewLine, " : ")
+                                            Exit Sub
                                         End Try
                                         StatusLabel.Text = "Domain '" & SelectedDomain & "' deleted..."
                                         DomainList.Items.RemoveByKey(SelectedDomain)

@@ -137,6 +137,22 @@ Public Class MailboxTests
     End Sub
 
     <Fact>
+    Public Sub AMailboxThatTheDatabaseRefusesIsReportedAndNotSelected()
+        Dim Form = Program.Start(True)
+        Try
+            Query("CREATE TRIGGER Refuse BEFORE INSERT ON Users BEGIN SELECT RAISE(ABORT, 'database or disk is full'); END")
+            OnUI(Sub()
+                     AddMailbox(Form, "dave")
+                     Assert.Contains("database or disk is full", Form.StatusLabel.Text)
+                     Assert.Equal(0, Form.UserList.Items.Count)
+                     Assert.Equal(0, Form.UserList.SelectedItems.Count)
+                 End Sub)
+        Finally
+            Program.Close(Form)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub APasswordIsRequiredAndAQuotaOutOfRangeIsStoredAsZero()
         Dim Form = Program.Start(True)
         Try

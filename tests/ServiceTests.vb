@@ -103,6 +103,46 @@ Public Class ServiceTests
     End Sub
 
     <Fact>
+    Public Sub ApplyOpensEachSMTPPortOnItsOwnWithTheOlderFirewallSyntax()
+        Dim Form = Program.Start(True)
+        Try
+            ' The older syntax is chosen on Windows XP and earlier, which this machine is not.
+            GetType(Manager).GetField("XPMode", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, True)
+            OnUI(Sub()
+                     Form.SMTPPortEntry.Text = "587"
+                     Click(Form.SMTPListenPortAdd)
+                     Click(Form.SaveSettings)
+                     Click(Form.ApplyButton)
+                 End Sub)
+            Assert.Contains("TekSMTP (SMTP)" & vbTab & "TCP" & vbTab & "587" & vbLf, Rules())
+            Assert.Contains("TekSMTP (SMTP)" & vbTab & "TCP" & vbTab & "25" & vbLf, Rules())
+        Finally
+            Program.Close(Form)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SettingsWithNoValidListenPortStartAndApplyAndLeaveTheSMTPRule()
+        Program.Close(Program.Start(True))
+        Dim Settings As String = Path.Combine(Folder, "BeltaraSMTP.ini")
+        File.WriteAllText(Settings, File.ReadAllText(Settings).Replace("SMTPPorts=25", "SMTPPorts=;").Replace("POP3Port=110", "POP3Port=0"))
+        Dim Form = Program.Start(False)
+        Try
+            OnUI(Sub()
+                     Assert.Equal(0, Form.SMTPListenPortsList.Items.Count)
+                     Form.POP3PortEntry.Text = "1110"
+                     Click(Form.SaveSettings)
+                     Click(Form.ApplyButton)
+                     Assert.Equal("New setting(s) applied.", Form.StatusLabel.Text)
+                 End Sub)
+            Assert.Contains("TekSMTP (POP3)" & vbTab & "TCP" & vbTab & "1110" & vbLf, Rules())
+            Assert.Contains("TekSMTP (SMTP)" & vbTab & "TCP" & vbTab & "25" & vbLf, Rules())
+        Finally
+            Program.Close(Form)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub TheApplicationLogShowsRefreshesAndClearsTheServiceEntries()
         Dim Form = Program.Start(True)
         Try

@@ -30,6 +30,23 @@ Public Class SettingsTests
     End Sub
 
     <Fact>
+    Public Sub ABlacklistSaveThatFailsKeepsTheStoredListsAndSaysSo()
+        Dim Form = Program.Start(True)
+        Try
+            Query("CREATE TRIGGER Refuse BEFORE INSERT ON DNSBL BEGIN SELECT RAISE(ABORT, 'database or disk is full'); END")
+            OnUI(Sub()
+                     Form.DNSBLList.Items("SORBS").Checked = False
+                     Click(Form.SaveSettings)
+                     Assert.Equal("Settings could not be saved...", Form.StatusLabel.Text)
+                 End Sub)
+            Assert.Equal(4L, Query("Select Count(*) From DNSBL"))
+            Assert.Equal(1L, Query("Select Enabled From DNSBL where DNSBLName = 'SORBS'"))
+        Finally
+            Program.Close(Form)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ExitSavesTheChangesWhenTheUserSaysYes()
         Dim Form = Program.Start(True)
         Try
