@@ -118,8 +118,7 @@ Partial Public Class MailManager
                 Table4_1.CommandText = "CREATE TABLE DNSBL ([DNSBLName] TEXT NOT NULL, [DNSBLDomain] TEXT COLLATE NOCASE, [Direct] INTEGER, [Enabled] INTEGER)"
                 Table5.CommandText = "CREATE TABLE Quarantine ([SMTPHost] TEXT NOT NULL, [DNSBL] TEXT COLLATE NOCASE, [EntryDate]  TEXT COLLATE NOCASE)"
 
-                ' Spins until the connection opens, retrying with no delay and no limit;
-                ' ConnectionState.Open is the value 1 tested below.
+                ' Spins until the connection opens, retrying with no delay and no limit.
                 Do
                     If Not Conn.State = ConnectionState.Open Then
                         Try
@@ -128,7 +127,7 @@ Partial Public Class MailManager
                         End Try
 
                     End If
-                Loop Until Conn.State = 1
+                Loop Until Conn.State = ConnectionState.Open
 
                 ' An existing table makes CREATE TABLE throw, which returns False at once, so with
                 ' "All" every table after the first existing one is skipped.

@@ -55,7 +55,7 @@ Partial Public Class MailManager
         sysMenuHandle = GetSystemMenu(Me.Handle, False)
         ' The separator goes in at position 5 so the service item sits at position 6. The service
         ' status code deletes and re-inserts position 6 by index, so this layout must not change.
-        InsertMenu(sysMenuHandle, 5, 3072, 0, "")
+        InsertMenu(sysMenuHandle, 5, MF_SEPARATOR Or MF_BYPOSITION, 0, "")
         InsertMenu(sysMenuHandle, 6, MF_BYPOSITION, IDM_Service, "S&tart Service")
         InsertMenu(sysMenuHandle, 7, MF_BYPOSITION, IDM_About, "About")
 

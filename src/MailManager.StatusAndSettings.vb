@@ -73,8 +73,7 @@ Partial Public Class MailManager
                     Status = RunCmd(1)
                 End If
                 If Not Status.ToLowerInvariant.Contains("error") Then
-                    ' The pause length is IDM_About, taken as milliseconds.
-                    Thread.Sleep(IDM_About)
+                    Thread.Sleep(1000)
                     Status = RunCmd(2)
                     If Not Status.ToLowerInvariant.Contains("error") Then
                         StatusLabel.Text = "Rebuilded the perf registry strings. Please refresh."

@@ -9,13 +9,10 @@ Partial Public Class MailManager
                 Case IDM_About
                     My.Forms.AboutBox.Visible = True
                     Return
-                ' IDM_About + 1 is &H3E9, the start/stop menu command.
-                Case IDM_About + 1
+                Case IDM_Service
                     Try
                         If ServiceStatus = "Started" Then
-                            ' IDM_About is &H3E8, so this waits 1000 ms before the stop request is
-                            ' sent.
-                            Thread.Sleep(IDM_About)
+                            Thread.Sleep(1000)
                             ServiceController.Stop()
                         Else
                             ServiceController.Start()
