@@ -9,7 +9,7 @@ Imports System.Runtime.InteropServices
 Partial Public Class MailManager
     Inherits Form
 
-#Region "Part One"
+#Region "Service start and database tables"
     Public Function ApplyChanges(ByVal status As Boolean, ByVal silent As Boolean) As Boolean
         ' Acts only when there is something to apply. If neither branch below returns, for example
         ' when the service is not installed, or it is running and status is False, the function
@@ -186,7 +186,7 @@ Partial Public Class MailManager
     End Function
 
 #End Region
-#Region "Part Two"
+#Region "DNSBL, quarantine and mailbox data"
 #Region "Populate Lists"
 
     ''' <summary>

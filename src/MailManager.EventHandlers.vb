@@ -12,10 +12,6 @@ Imports System.Management
 Partial Public Class MailManager
     Inherits System.Windows.Forms.Form
 
-#Region "Shared Variables"
-#End Region
-
-
 #Region "Handles Events"
     Private Sub UserList_SelectedIndexChanged(sender As Object, e As EventArgs) Handles UserList.SelectedIndexChanged
         If UserList.SelectedItems.Count = 1 Then
