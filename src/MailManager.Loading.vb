@@ -663,7 +663,8 @@ Partial Public Class MailManager
 
     ''' <summary>
     ''' Receives the service's status messages on udplistener and hands each one, with FormHandle,
-    ''' to a new UDPReceiver, until Exiting2 sets StopListenerThread and closes the listener.
+    ''' to a new UDPReceiver, until MailManager_FormClosing sets StopListenerThread and closes the
+    ''' listener.
     ''' </summary>
     Private Sub ListenUDP()
         Dim RemoteEndPoint As New IPEndPoint(IPAddress.Any, 0)

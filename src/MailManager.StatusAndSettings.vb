@@ -196,11 +196,11 @@ Partial Public Class MailManager
     End Sub
 
     ''' <summary>
-    ''' Port and certificate changes also set RestartRequired. SettingsChangedN handles the changes
-    ''' that do not need a restart. A drop-down list's choice is handled by SelectedIndexChanged as
-    ''' well, since Mono raises no TextChanged for it.
+    ''' Port and certificate changes also set RestartRequired. SettingsChangedNoRestart handles the
+    ''' changes that do not need a restart. A drop-down list's choice is handled by
+    ''' SelectedIndexChanged as well, since Mono raises no TextChanged for it.
     ''' </summary>
-    Private Sub SettingsChangedR(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SMTPPortEntry.TextChanged, ServerCert.TextChanged, ServerCert.SelectedIndexChanged, POP3PortEntry.TextChanged
+    Private Sub SettingsChangedRestart(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SMTPPortEntry.TextChanged, ServerCert.TextChanged, ServerCert.SelectedIndexChanged, POP3PortEntry.TextChanged
 
         ' Setting Text to the same trimmed value does not raise TextChanged again, so this handler
         ' does not loop.
@@ -213,7 +213,7 @@ Partial Public Class MailManager
         SettingsSaved = False
         StatusLabel.Text = "Click Apply or Save to make settings change active"
     End Sub
-    Private Sub SettingsChangedN(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LoggingLevel.TextChanged, LoggingLevel.SelectedIndexChanged, StartupMode.TextChanged, StartupMode.SelectedIndexChanged, AuthRequiredCheck.CheckedChanged, DiscoveryEndsEntry.ValueChanged, RetentionDurationEntry.ValueChanged, FailureCountEntry.ValueChanged, QuarantinePeriodEntry.TextChanged, FailurePeriodEntry.TextChanged, ProperHELOCheckCheck.CheckedChanged, SPFCheckList.TextChanged, SPFCheckList.SelectedIndexChanged
+    Private Sub SettingsChangedNoRestart(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LoggingLevel.TextChanged, LoggingLevel.SelectedIndexChanged, StartupMode.TextChanged, StartupMode.SelectedIndexChanged, AuthRequiredCheck.CheckedChanged, DiscoveryEndsEntry.ValueChanged, RetentionDurationEntry.ValueChanged, FailureCountEntry.ValueChanged, QuarantinePeriodEntry.TextChanged, FailurePeriodEntry.TextChanged, ProperHELOCheckCheck.CheckedChanged, SPFCheckList.TextChanged, SPFCheckList.SelectedIndexChanged
 
         QuarantinePeriodEntry.Text = QuarantinePeriodEntry.Text.Trim
         FailurePeriodEntry.Text = FailurePeriodEntry.Text.Trim
@@ -501,7 +501,7 @@ Partial Public Class MailManager
         store.Close()
     End Sub
 
-    Private Sub Exiting1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExitToolStripMenuItem.Click
+    Private Sub ExitToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExitToolStripMenuItem.Click
         If Not SettingsSaved Then
             If MessageBox.Show("Setting changes not saved." + vbCrLf + "Save changes?", "Save changes?", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
                 SaveSettings_Click(sender, e)
@@ -518,7 +518,7 @@ Partial Public Class MailManager
     ''' Runs for every close, including the Exit menu. Cleanup errors are swallowed so closing
     ''' always goes ahead.
     ''' </summary>
-    Private Sub Exiting2(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub MailManager_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Try
             StopListenerThread = True
             udplistener.Close()
