@@ -428,19 +428,19 @@ Partial Public Class MailManager
     ''' are left out, so the server never reports itself. Returns "" when no other process holds the
     ''' port.
     ''' </summary>
-    Private Function SocketUsed(ByVal Procotol As String, ByVal IPAddr As String, ByVal Prt As String, ByVal Service As String) As String
+    Private Function SocketUsed(ByVal Protocol As String, ByVal IPAddr As String, ByVal Port As String, ByVal Service As String) As String
 
         Dim Listener As String = ""
 
         Dim SocketList As New Hashtable
         Dim Listening As New Hashtable
-        Dim ProcessID As New Hashtable
+        Dim ProcessNames As New Hashtable
 
         Dim ProcessList As Process() = Process.GetProcesses
         Dim InfoCapture As New ProcessStartInfo With {.CreateNoWindow = True, .WindowStyle = ProcessWindowStyle.Hidden, .UseShellExecute = False, .RedirectStandardOutput = True, .FileName = "netstat", .Arguments = "-ano"}
 
         For Each ProcInfo As Process In ProcessList
-            ProcessID.Add(ProcInfo.Id.ToString, If(ProcInfo.MainWindowTitle = "", ProcInfo.ProcessName, ProcInfo.MainWindowTitle))
+            ProcessNames.Add(ProcInfo.Id.ToString, If(ProcInfo.MainWindowTitle = "", ProcInfo.ProcessName, ProcInfo.MainWindowTitle))
         Next
 
         Dim ShellCapture As Process = Process.Start(InfoCapture)
@@ -454,34 +454,34 @@ Partial Public Class MailManager
                     ' A row that does not split into the expected columns is dropped instead of
                     ' ending the scan.
                     Try
-                        Dim Sockets As String = NetStatStream.ReadLine.Trim
-                        Do While Sockets.Contains("  ")
-                            Sockets = Sockets.Replace("  ", " ")
+                        Dim SocketLine As String = NetStatStream.ReadLine.Trim
+                        Do While SocketLine.Contains("  ")
+                            SocketLine = SocketLine.Replace("  ", " ")
                         Loop
-                        Dim ArrangedSocket As String() = Sockets.Split(" "c)
-                        If ArrangedSocket.Length > 1 Then
-                            Dim Protocol As String = ArrangedSocket(1).Trim
-                            Dim Local As String = ArrangedSocket(3).Trim
+                        Dim Columns As String() = SocketLine.Split(" "c)
+                        If Columns.Length > 1 Then
+                            Dim LocalEndPoint As String = Columns(1).Trim
+                            Dim State As String = Columns(3).Trim
                             ' UDP rows have no State column, so their foreign address is "*:*" and
                             ' the PID sits one column earlier than on TCP rows.
-                            Dim Active As Boolean = If(ArrangedSocket(2).Trim = "*:*", True, False)
+                            Dim NoStateColumn As Boolean = If(Columns(2).Trim = "*:*", True, False)
                             ' Bracketed IPv6 addresses are skipped, because splitting them on ":"
                             ' would not give an address and a port.
-                            If Not Protocol.Contains("[") Then
-                                If Local = "LISTENING" OrElse Active Then
-                                    Dim [Type] As String = ArrangedSocket(0).ToUpper.Trim
-                                    Dim ExternalAddress As String = Protocol.Split(":"c).GetValue(0)
-                                    Dim ExternalPort As String = Protocol.Split(":"c).GetValue(1)
-                                    Dim ListeningService As String = If(Active, ArrangedSocket(3).Trim, ArrangedSocket(4).Trim)
+                            If Not LocalEndPoint.Contains("[") Then
+                                If State = "LISTENING" OrElse NoStateColumn Then
+                                    Dim SocketProtocol As String = Columns(0).ToUpper.Trim
+                                    Dim LocalAddress As String = LocalEndPoint.Split(":"c).GetValue(0)
+                                    Dim LocalPort As String = LocalEndPoint.Split(":"c).GetValue(1)
+                                    Dim OwnerPID As String = If(NoStateColumn, Columns(3).Trim, Columns(4).Trim)
                                     ' Each socket is stored under "address:port:TYPE". A socket
                                     ' bound to a specific address is also stored under
                                     ' "port:TYPE", so a wildcard query can still find it. The
                                     ' first owner seen for a key wins.
-                                    If Not SocketList.ContainsKey(Protocol & ":" & [Type]) AndAlso ProcessID(ListeningService) <> Service Then
-                                        SocketList.Add(Protocol & ":" & [Type], If(ProcessID.ContainsKey(ListeningService), ProcessID(ListeningService), "Unknown"))
+                                    If Not SocketList.ContainsKey(LocalEndPoint & ":" & SocketProtocol) AndAlso ProcessNames(OwnerPID) <> Service Then
+                                        SocketList.Add(LocalEndPoint & ":" & SocketProtocol, If(ProcessNames.ContainsKey(OwnerPID), ProcessNames(OwnerPID), "Unknown"))
                                     End If
-                                    If ExternalAddress <> "0.0.0.0" AndAlso Not SocketList.ContainsKey(ExternalPort & ":" & [Type]) AndAlso ProcessID(ListeningService) <> Service Then
-                                        SocketList.Add(ExternalPort & ":" & [Type], If(ProcessID.ContainsKey(ListeningService), ProcessID(ListeningService), "Unknown"))
+                                    If LocalAddress <> "0.0.0.0" AndAlso Not SocketList.ContainsKey(LocalPort & ":" & SocketProtocol) AndAlso ProcessNames(OwnerPID) <> Service Then
+                                        SocketList.Add(LocalPort & ":" & SocketProtocol, If(ProcessNames.ContainsKey(OwnerPID), ProcessNames(OwnerPID), "Unknown"))
                                     End If
                                 End If
                             End If
@@ -495,14 +495,14 @@ Partial Public Class MailManager
         End Try
         ShellCapture.Dispose()
 
-        If SocketList.ContainsKey(IPAddr & ":" & Prt & ":" & Procotol) Then
-            Listener = SocketList.Item(IPAddr & ":" & Prt & ":" & Procotol)
-        ElseIf SocketList.ContainsKey("0.0.0.0" & ":" & Prt & ":" & Procotol) Then
-            Listener = SocketList.Item("0.0.0.0" & ":" & Prt & ":" & Procotol)
+        If SocketList.ContainsKey(IPAddr & ":" & Port & ":" & Protocol) Then
+            Listener = SocketList.Item(IPAddr & ":" & Port & ":" & Protocol)
+        ElseIf SocketList.ContainsKey("0.0.0.0" & ":" & Port & ":" & Protocol) Then
+            Listener = SocketList.Item("0.0.0.0" & ":" & Port & ":" & Protocol)
         End If
 
         If IPAddr = "0.0.0.0" AndAlso Listener = "" Then
-            Listener = SocketList.Item(Prt & ":" & Procotol)
+            Listener = SocketList.Item(Port & ":" & Protocol)
         End If
 
         Return Listener

@@ -10,9 +10,9 @@ Partial Public Class MailManager
     Inherits Form
 
 #Region "Service start and database tables"
-    Public Function ApplyChanges(ByVal status As Boolean, ByVal silent As Boolean) As Boolean
+    Public Function ApplyChanges(ByVal Restart As Boolean, ByVal silent As Boolean) As Boolean
         ' Acts only when there is something to apply. If neither branch below returns, for example
-        ' when the service is not installed, or it is running and status is False, the function
+        ' when the service is not installed, or it is running and Restart is False, the function
         ' returns the default False.
         If ApplyButton.Enabled Or Not SettingsSaved = True Then
             If ServiceInstalled Then
@@ -23,7 +23,7 @@ Partial Public Class MailManager
                         ServiceController.Start()
                         ServiceStatus = "Starting"
                         Return True
-                    ElseIf status Then
+                    ElseIf Restart Then
 
                         If RestartRequired = True Then
 
@@ -52,7 +52,7 @@ Partial Public Class MailManager
                     If Not Reason = "" Then StatusLabel.Text = Reason Else Reason = ex.Message
                     ' This overwrites the label set above, so the shown text always ends with
                     ' either the WMI state or the exception message.
-                    StatusLabel.Text = "Cannot " & If(status, "re", "") & "start TekSMTP Service. " & Reason
+                    StatusLabel.Text = "Cannot " & If(Restart, "re", "") & "start TekSMTP Service. " & Reason
                     MyNewNTForm.settext("TekSMTP " & My.Application.Info.Version.ToString.Substring(0, 3) & " - [Stopped]")
                     ThreadControl.Image = StartImage
                     MyNewNTForm.makeoff()
@@ -101,22 +101,22 @@ Partial Public Class MailManager
     Private Function CreateTables(ByVal Table As String) As Boolean
         Using Conn As New SQLiteConnection(Conn_Str)
             Conn.Open()
-            Dim Table1, Table2, Table3, Table4, Table5 As SQLiteCommand
-            Table1 = Conn.CreateCommand
-            Table2 = Conn.CreateCommand
-            Table3 = Conn.CreateCommand
-            Table4 = Conn.CreateCommand
-            Dim Table4_1 As SQLiteCommand = Conn.CreateCommand
-            Table5 = Conn.CreateCommand
+            Dim UsersTable, DomainsTable, AddressTable, MailQueTable, QuarantineTable As SQLiteCommand
+            UsersTable = Conn.CreateCommand
+            DomainsTable = Conn.CreateCommand
+            AddressTable = Conn.CreateCommand
+            MailQueTable = Conn.CreateCommand
+            Dim DNSBLTable As SQLiteCommand = Conn.CreateCommand
+            QuarantineTable = Conn.CreateCommand
 
             If isConn_Str_Initialized Then
-                Table1.CommandText = "CREATE TABLE Users ([UserName] TEXT COLLATE NOCASE NOT NULL, [Password] TEXT, [FullName] TEXT COLLATE NOCASE, [Description] TEXT COLLATE NOCASE, [Domain] TEXT COLLATE NOCASE, [Quota] INTEGER, [AuthenticationType] TEXT COLLATE NOCASE, [Forward] TEXT COLLATE NOCASE, [KeepCopy] INTEGER, [Enabled] INTEGER)"
-                Table2.CommandText = "CREATE TABLE Domains ([Domain] TEXT COLLATE NOCASE NOT NULL, [Enabled] INTEGER)"
-                Table3.CommandText = "CREATE TABLE Address ([Address] TEXT NOT NULL, [Username] TEXT)"
-                Table4.CommandText = "CREATE TABLE MailQue ([MailId] TEXT NOT NULL, [UserName] TEXT COLLATE NOCASE, [From] TEXT COLLATE NOCASE, [Priority] TEXT, [Subject] TEXT COLLATE NOCASE, [ReceivedDate] TEXT COLLATE NOCASE, [Received] INTEGER)"
+                UsersTable.CommandText = "CREATE TABLE Users ([UserName] TEXT COLLATE NOCASE NOT NULL, [Password] TEXT, [FullName] TEXT COLLATE NOCASE, [Description] TEXT COLLATE NOCASE, [Domain] TEXT COLLATE NOCASE, [Quota] INTEGER, [AuthenticationType] TEXT COLLATE NOCASE, [Forward] TEXT COLLATE NOCASE, [KeepCopy] INTEGER, [Enabled] INTEGER)"
+                DomainsTable.CommandText = "CREATE TABLE Domains ([Domain] TEXT COLLATE NOCASE NOT NULL, [Enabled] INTEGER)"
+                AddressTable.CommandText = "CREATE TABLE Address ([Address] TEXT NOT NULL, [Username] TEXT)"
+                MailQueTable.CommandText = "CREATE TABLE MailQue ([MailId] TEXT NOT NULL, [UserName] TEXT COLLATE NOCASE, [From] TEXT COLLATE NOCASE, [Priority] TEXT, [Subject] TEXT COLLATE NOCASE, [ReceivedDate] TEXT COLLATE NOCASE, [Received] INTEGER)"
 
-                Table4_1.CommandText = "CREATE TABLE DNSBL ([DNSBLName] TEXT NOT NULL, [DNSBLDomain] TEXT COLLATE NOCASE, [Direct] INTEGER, [Enabled] INTEGER)"
-                Table5.CommandText = "CREATE TABLE Quarantine ([SMTPHost] TEXT NOT NULL, [DNSBL] TEXT COLLATE NOCASE, [EntryDate]  TEXT COLLATE NOCASE)"
+                DNSBLTable.CommandText = "CREATE TABLE DNSBL ([DNSBLName] TEXT NOT NULL, [DNSBLDomain] TEXT COLLATE NOCASE, [Direct] INTEGER, [Enabled] INTEGER)"
+                QuarantineTable.CommandText = "CREATE TABLE Quarantine ([SMTPHost] TEXT NOT NULL, [DNSBL] TEXT COLLATE NOCASE, [EntryDate]  TEXT COLLATE NOCASE)"
 
                 ' Spins until the connection opens, retrying with no delay and no limit.
                 Do
@@ -133,47 +133,47 @@ Partial Public Class MailManager
                 ' "All" every table after the first existing one is skipped.
                 Try
                     If Table = "Users" Or Table = "All" Then
-                        Table1.ExecuteNonQuery()
-                        Table1.CommandText = "CREATE INDEX [IX_Users] ON Users ([UserName] ASC)"
-                        Table1.ExecuteNonQuery()
+                        UsersTable.ExecuteNonQuery()
+                        UsersTable.CommandText = "CREATE INDEX [IX_Users] ON Users ([UserName] ASC)"
+                        UsersTable.ExecuteNonQuery()
 
                     End If
                     If Table = "Domains" Or Table = "All" Then
-                        Table2.ExecuteNonQuery()
-                        Table2.CommandText = "CREATE INDEX [IX_Domains] ON Domains ([Domain] ASC)"
-                        Table2.ExecuteNonQuery()
+                        DomainsTable.ExecuteNonQuery()
+                        DomainsTable.CommandText = "CREATE INDEX [IX_Domains] ON Domains ([Domain] ASC)"
+                        DomainsTable.ExecuteNonQuery()
                     End If
                     If Table = "Address" Or Table = "All" Then
-                        Table3.ExecuteNonQuery()
-                        Table3.CommandText = "CREATE INDEX [IX_Address] ON Address ([Address] ASC)"
-                        Table3.ExecuteNonQuery()
+                        AddressTable.ExecuteNonQuery()
+                        AddressTable.CommandText = "CREATE INDEX [IX_Address] ON Address ([Address] ASC)"
+                        AddressTable.ExecuteNonQuery()
                     End If
                     If Table = "MailQue" Or Table = "All" Then
-                        Table4.ExecuteNonQuery()
-                        Table4.CommandText = "CREATE INDEX [IX_MailQue_1] ON MailQue ([MailId] ASC)"
-                        Table4.ExecuteNonQuery()
-                        Table4.CommandText = "CREATE INDEX [IX_MailQue_2] ON MailQue ([UserName] ASC)"
-                        Table4.ExecuteNonQuery()
-                        Table4.CommandText = "CREATE INDEX [IX_MailQue_3] ON MailQue ([From] ASC)"
-                        Table4.ExecuteNonQuery()
-                        Table4.CommandText = "CREATE INDEX [IX_MailQue_4] ON MailQue ([ReceivedDate] ASC)"
-                        Table4.ExecuteNonQuery()
+                        MailQueTable.ExecuteNonQuery()
+                        MailQueTable.CommandText = "CREATE INDEX [IX_MailQue_1] ON MailQue ([MailId] ASC)"
+                        MailQueTable.ExecuteNonQuery()
+                        MailQueTable.CommandText = "CREATE INDEX [IX_MailQue_2] ON MailQue ([UserName] ASC)"
+                        MailQueTable.ExecuteNonQuery()
+                        MailQueTable.CommandText = "CREATE INDEX [IX_MailQue_3] ON MailQue ([From] ASC)"
+                        MailQueTable.ExecuteNonQuery()
+                        MailQueTable.CommandText = "CREATE INDEX [IX_MailQue_4] ON MailQue ([ReceivedDate] ASC)"
+                        MailQueTable.ExecuteNonQuery()
                     End If
                     ' Seeds the default blocklists; Direct is 0 for all of them and the last one
                     ' is inserted disabled.
                     If Table = "DNSBL" Or Table = "All" Then
-                        Table4_1.ExecuteNonQuery()
-                        Table4_1.CommandText = "INSERT into DNSBL ([DNSBLName], [DNSBLDomain], [Direct], [Enabled]) values ('ARM Research Labs', 'truncate.gbudb.net', 0, 1)"
-                        Table4_1.ExecuteNonQuery()
-                        Table4_1.CommandText = "INSERT into DNSBL ([DNSBLName], [DNSBLDomain], [Direct], [Enabled]) values ('SORBS', 'dnsbl.sorbs.net', 0, 1)"
-                        Table4_1.ExecuteNonQuery()
-                        Table4_1.CommandText = "INSERT into DNSBL ([DNSBLName], [DNSBLDomain], [Direct], [Enabled]) values ('Spamhaus SBL Advisory', 'sbl.spamhaus.org', 0, 1)"
-                        Table4_1.ExecuteNonQuery()
-                        Table4_1.CommandText = "INSERT into DNSBL ([DNSBLName], [DNSBLDomain], [Direct], [Enabled]) values ('proxyBL', 'dnsbl.proxybl.org', 0, 0)"
-                        Table4_1.ExecuteNonQuery()
+                        DNSBLTable.ExecuteNonQuery()
+                        DNSBLTable.CommandText = "INSERT into DNSBL ([DNSBLName], [DNSBLDomain], [Direct], [Enabled]) values ('ARM Research Labs', 'truncate.gbudb.net', 0, 1)"
+                        DNSBLTable.ExecuteNonQuery()
+                        DNSBLTable.CommandText = "INSERT into DNSBL ([DNSBLName], [DNSBLDomain], [Direct], [Enabled]) values ('SORBS', 'dnsbl.sorbs.net', 0, 1)"
+                        DNSBLTable.ExecuteNonQuery()
+                        DNSBLTable.CommandText = "INSERT into DNSBL ([DNSBLName], [DNSBLDomain], [Direct], [Enabled]) values ('Spamhaus SBL Advisory', 'sbl.spamhaus.org', 0, 1)"
+                        DNSBLTable.ExecuteNonQuery()
+                        DNSBLTable.CommandText = "INSERT into DNSBL ([DNSBLName], [DNSBLDomain], [Direct], [Enabled]) values ('proxyBL', 'dnsbl.proxybl.org', 0, 0)"
+                        DNSBLTable.ExecuteNonQuery()
                     End If
                     If Table = "Quarantine" Or Table = "All" Then
-                        Table5.ExecuteNonQuery()
+                        QuarantineTable.ExecuteNonQuery()
                     End If
                     Conn.Close()
                 Catch ex As SQLiteException
@@ -206,19 +206,19 @@ Partial Public Class MailManager
                                 Dim NewItem As ListViewItem
                                 While DR.Read
                                     NewItem = New ListViewItem
-                                    Dim pState As String = Trim(If(IsDBNull(DR(0)), "", DR(0)))
-                                    Dim Setting As String = Trim(If(IsDBNull(DR(1)), "", DR(1)))
+                                    Dim DNSBLName As String = Trim(If(IsDBNull(DR(0)), "", DR(0)))
+                                    Dim DNSBLDomain As String = Trim(If(IsDBNull(DR(1)), "", DR(1)))
                                     ' "Yes" is the exact text SaveDNSBLList maps back to 1; any
                                     ' other text saves as 0.
-                                    Dim Value As String = If(If(IsDBNull(DR(2)), 0, DR(2)) = 1, "Yes", "No")
-                                    Dim Checked As Boolean = If(If(IsDBNull(DR(3)), 0, DR(3)) = 1, 1, 0)
+                                    Dim DirectText As String = If(If(IsDBNull(DR(2)), 0, DR(2)) = 1, "Yes", "No")
+                                    Dim IsEnabled As Boolean = If(If(IsDBNull(DR(3)), 0, DR(3)) = 1, 1, 0)
                                     ' SaveDNSBLList writes Name, not Text, back as DNSBLName, so
                                     ' editing Text alone does not change the saved name.
-                                    NewItem.Name = pState
-                                    NewItem.Text = pState
-                                    NewItem.SubItems.Add(Setting)
-                                    NewItem.SubItems.Add(Value)
-                                    NewItem.Checked = Checked
+                                    NewItem.Name = DNSBLName
+                                    NewItem.Text = DNSBLName
+                                    NewItem.SubItems.Add(DNSBLDomain)
+                                    NewItem.SubItems.Add(DirectText)
+                                    NewItem.Checked = IsEnabled
                                     DNSBLList.Items.Add(NewItem)
                                 End While
 

@@ -317,9 +317,9 @@ Partial Public Class MailManager
         End Select
     End Sub
 
-    Public Shared Function TimePart(ByVal MyTimeVaule As Date) As String
+    Public Shared Function TimePart(ByVal MyTimeValue As Date) As String
         ' Zero-pads each part into 24-hour HH:mm:ss, so 9:05:03 becomes "09:05:03".
-        Return If(MyTimeVaule.Hour < 10, "0" & MyTimeVaule.Hour, MyTimeVaule.Hour) & ":" & If(MyTimeVaule.Minute < 10, "0" & MyTimeVaule.Minute, MyTimeVaule.Minute) & ":" & If(MyTimeVaule.Second < 10, "0" & MyTimeVaule.Second, MyTimeVaule.Second)
+        Return If(MyTimeValue.Hour < 10, "0" & MyTimeValue.Hour, MyTimeValue.Hour) & ":" & If(MyTimeValue.Minute < 10, "0" & MyTimeValue.Minute, MyTimeValue.Minute) & ":" & If(MyTimeValue.Second < 10, "0" & MyTimeValue.Second, MyTimeValue.Second)
     End Function
 
     Private Function GeneratehashII(ByVal Source As Byte()) As String

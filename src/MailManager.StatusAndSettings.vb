@@ -25,9 +25,9 @@ Partial Public Class MailManager
                 ' offers "Stop Service", which means the service was last seen running.
                 Dim perfCounterCategory = New PerformanceCounterCategory("BeltaraSMTP")
                 Dim counterInstances = perfCounterCategory.GetInstanceNames()
-                Dim TSMTP() As Process = System.Diagnostics.Process.GetProcessesByName("BeltaraSMTP")
-                If TSMTP.Length > 0 Then
-                    StartupDate.Text = TSMTP(0).StartTime
+                Dim ServiceProcesses() As Process = System.Diagnostics.Process.GetProcessesByName("BeltaraSMTP")
+                If ServiceProcesses.Length > 0 Then
+                    StartupDate.Text = ServiceProcesses(0).StartTime
                 Else
                     StartupDate.Text = "N/A"
                 End If

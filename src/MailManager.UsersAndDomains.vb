@@ -243,7 +243,7 @@ Partial Public Class MailManager
                     Dim DomainListViewItem As ListViewItem
 
                     Using SQLiteComm1 As SQLiteCommand = SQLiteConn1.CreateCommand
-                        Dim STEMP As String
+                        Dim DomainName As String
                         Dim SQLiteCommReader As SQLiteDataReader
                         SQLiteComm1.CommandText = "SELECT distinct Domain from Domains order by Domain asc"
                         ' The list is cleared before reading, so a failed query leaves it empty
@@ -252,17 +252,17 @@ Partial Public Class MailManager
                         SQLiteCommReader = SQLiteComm1.ExecuteReader
                         Using SQLiteCommReader
                             Do While SQLiteCommReader.Read()
-                                STEMP = Trim(SQLiteCommReader.Item(0))
+                                DomainName = Trim(SQLiteCommReader.Item(0))
                                 DomainListViewItem = New ListViewItem
-                                DomainListViewItem.Name = STEMP
-                                DomainListViewItem.Text = STEMP
+                                DomainListViewItem.Name = DomainName
+                                DomainListViewItem.Text = DomainName
                                 ' The domain held in SelectedDomain is reselected and scrolled
                                 ' into view after the list is rebuilt.
-                                If STEMP = SelectedDomain Then
+                                If DomainName = SelectedDomain Then
                                     DomainListViewItem.Selected = True
                                 End If
                                 DomainList.Items.Add(DomainListViewItem)
-                                If STEMP = SelectedDomain Then DomainListViewItem.EnsureVisible()
+                                If DomainName = SelectedDomain Then DomainListViewItem.EnsureVisible()
 
                             Loop
                         End Using
