@@ -24,7 +24,7 @@ Public Class EmbeddedAssembly
         Using stm As System.IO.Stream = currentAsm.GetManifestResourceStream(embeddedResource)
             ' Either the file is not existed or it is not mark as embedded resource  
             If stm Is Nothing Then
-                Throw New Exception(embeddedResource + Convert.ToString(" is not found."))
+                Throw New Exception(embeddedResource & " is not found.")
             End If
 
             ' Get byte[] from the file from within the embedded resource

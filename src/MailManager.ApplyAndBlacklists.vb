@@ -28,13 +28,11 @@ Partial Public Class MailManager
             End If
         End If
 
-        OldPOP3Port = POP3Port
-        _IPort = 0
         Try
             ' Non-numeric text throws here and the Catch runs with _IPort still 0. The range check
             ' below then turns that 0 into 110.
             POP3Port = POP3PortEntry.Text
-            Int16.TryParse(CStr(POP3Port), Globalization.NumberStyles.Integer, Nothing, _IPort)
+            Int16.TryParse(POP3Port, Globalization.NumberStyles.Integer, Nothing, _IPort)
         Catch
             POP3PortEntry.Text = _IPort
             POP3Port = POP3PortEntry.Text
@@ -464,7 +462,7 @@ Partial Public Class MailManager
                             Dim State As String = Columns(3).Trim
                             ' UDP rows have no State column, so their foreign address is "*:*" and
                             ' the PID sits one column earlier than on TCP rows.
-                            Dim NoStateColumn As Boolean = If(Columns(2).Trim = "*:*", True, False)
+                            Dim NoStateColumn As Boolean = Columns(2).Trim = "*:*"
                             ' Bracketed IPv6 addresses are skipped, because splitting them on ":"
                             ' would not give an address and a port.
                             If Not LocalEndPoint.Contains("[") Then

@@ -68,7 +68,6 @@ Partial Public Class MailManager
         Using Conn As New SQLiteConnection(Conn_Str)
             Using Comm As SQLiteCommand = Conn.CreateCommand
                 Conn.Open()
-                Dim Result As String = ""
                 ' In seconds; bounds each sqlite_master lookup.
                 Comm.CommandTimeout = 5
                 Comm.CommandText = "Select Count(*) From (SELECT distinct tbl_name FROM sqlite_master where tbl_name = 'Users')"
@@ -211,7 +210,7 @@ Partial Public Class MailManager
                                     ' "Yes" is the exact text SaveDNSBLList maps back to 1; any
                                     ' other text saves as 0.
                                     Dim DirectText As String = If(If(IsDBNull(DR(2)), 0, DR(2)) = 1, "Yes", "No")
-                                    Dim IsEnabled As Boolean = If(If(IsDBNull(DR(3)), 0, DR(3)) = 1, 1, 0)
+                                    Dim IsEnabled As Boolean = If(IsDBNull(DR(3)), 0, DR(3)) = 1
                                     ' SaveDNSBLList writes Name, not Text, back as DNSBLName, so
                                     ' editing Text alone does not change the saved name.
                                     NewItem.Name = DNSBLName

@@ -267,10 +267,9 @@ Partial Public Class MailManager
     Private Sub SMTPToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles SMTPToolStripMenuItem.Click
         Try
             Dim tmpDateTime As System.DateTime = Now
-            Dim FileToOpen As String = ""
             ' Month and day get a leading zero below 10. For example, month 3 and day 7 give
             ' "...0307.log".
-            FileToOpen = My.Application.Info.DirectoryPath & "\Logs\SMTP-" & tmpDateTime.Year & If(tmpDateTime.Month < 10, 0, "") & tmpDateTime.Month & If(tmpDateTime.Day < 10, 0, "") & tmpDateTime.Day & ".log"
+            Dim FileToOpen As String = My.Application.Info.DirectoryPath & "\Logs\SMTP-" & tmpDateTime.Year & If(tmpDateTime.Month < 10, 0, "") & tmpDateTime.Month & If(tmpDateTime.Day < 10, 0, "") & tmpDateTime.Day & ".log"
             ' Opens the file with its associated program. A missing file throws and is reported
             ' below.
             Process.Start(FileToOpen)
@@ -282,8 +281,7 @@ Partial Public Class MailManager
     Private Sub POP3ToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles POP3ToolStripMenuItem.Click
         Try
             Dim tmpDateTime As System.DateTime = Now
-            Dim FileToOpen As String = ""
-            FileToOpen = My.Application.Info.DirectoryPath & "\Logs\POP3-" & tmpDateTime.Year & If(tmpDateTime.Month < 10, 0, "") & tmpDateTime.Month & If(tmpDateTime.Day < 10, 0, "") & tmpDateTime.Day & ".log"
+            Dim FileToOpen As String = My.Application.Info.DirectoryPath & "\Logs\POP3-" & tmpDateTime.Year & If(tmpDateTime.Month < 10, 0, "") & tmpDateTime.Month & If(tmpDateTime.Day < 10, 0, "") & tmpDateTime.Day & ".log"
             Process.Start(FileToOpen)
         Catch
             StatusLabel.Text = "Can not open log file..."
@@ -434,8 +432,6 @@ Partial Public Class MailManager
 
             Dim SettingsResult As Boolean = SaveSettingsSub()
 
-            Dim Answer As Boolean = False
-
             If SettingsResult = True Then
                 StatusLabel.Text = "New setting(s) saved."
                 SettingsSaved = True
@@ -457,7 +453,7 @@ Partial Public Class MailManager
     ''' </summary>
     Public Shared Function Resolves(ByVal input As String) As Boolean
         Try
-            Dim resolved As String = Dns.GetHostEntry(input).ToString
+            Dns.GetHostEntry(input)
         Catch
             Return False
         End Try

@@ -564,7 +564,6 @@ Partial Public Class MailManager
 
         LoggingLevel.Text = ReverseLoggingLevels(Logging.ToString)
         SMTPDomainEntry.Text = SMTPDomain
-        LoggingLevel.Text = ReverseLoggingLevels(Logging.ToString)
         AuthRequiredCheck.Checked = RequestSMTPAuthentication
 
         SPFCheckList.Text = [Enum].GetName(GetType(SPFCheckLevel), SPFCheck)

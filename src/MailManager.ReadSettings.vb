@@ -296,7 +296,6 @@ Partial Public Class MailManager
     End Sub
 
     Public Shared Sub UpdateGUI(ByVal Command As String, ByVal Message As String, ByVal FormHandle As Form)
-        Dim ParentList As ListViewItem = New ListViewItem()
         Select Case Command
             Case "SetRegistration"
             Case "UnSetRegistration"
@@ -336,14 +335,11 @@ Partial Public Class MailManager
 
     Public Sub GetStartupMode()
         Try
-            Dim ANames() As String
             Dim MyManagementPath As New System.Management.ManagementPath
             MyManagementPath.Server = Environment.MachineName
             MyManagementPath.NamespacePath = "root\CIMV2"
             MyManagementPath.RelativePath = "Win32_service.Name='BeltaraSMTP'"
             Dim MyObj As New ManagementObject(MyManagementPath)
-            Dim InParamsDef() As String = {StartupMode.Text}
-            ANames = InParamsDef
             Dim OutParams As Object
 
             ' WMI reports "Auto", which the combo box shows as "Automatic". Other modes are copied

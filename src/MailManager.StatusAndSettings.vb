@@ -126,7 +126,6 @@ Partial Public Class MailManager
     ''' ReadingLog stops the timer from starting a second reader while this one runs.
     ''' </summary>
     Private Sub GetEventlog()
-        Dim ErrorMessage As String
         Dim LogCount As Integer = 0
         Dim MyLog As New EventLog("Application", ".")
         Try
@@ -146,7 +145,7 @@ Partial Public Class MailManager
                 LogItem.Text = MyLogItem.TimeGenerated
                 LogItem.SubItems.Add(Format(MyLogItem.TimeGenerated, "dd.MM.yyyy"))
                 LogItem.SubItems.Add(Format(MyLogItem.TimeGenerated, "HH:mm.ss"))
-                LogItem.SubItems.Add(CType(MyLogItem.EntryType, EventLogEntryType).ToString)
+                LogItem.SubItems.Add(MyLogItem.EntryType.ToString)
                 Select Case MyLogItem.EntryType
                     Case EventLogEntryType.Error
                         LogItem.ForeColor = Color.Red
@@ -187,8 +186,7 @@ Partial Public Class MailManager
             End If
             FormHandle.BeginInvoke(New SWLogSubCB(AddressOf SWLogSub), False)
         Catch ex As Exception
-            ErrorMessage = ex.Message
-            FormHandle.BeginInvoke(New SetMessageCB(AddressOf SetMessage), ErrorMessage & " (Event Log)")
+            FormHandle.BeginInvoke(New SetMessageCB(AddressOf SetMessage), ex.Message & " (Event Log)")
         End Try
         MyLog.Dispose()
         ' Stays outside the Try so the flag is cleared after errors as well.
@@ -530,9 +528,8 @@ Partial Public Class MailManager
     End Sub
 
     Public Function SaveSettingsSub() As Boolean
-        Dim OldSettingsFile As String
         Dim SettingsFile As String = "BeltaraSMTP.ini"
-        OldSettingsFile = "BeltaraSMTP.old.ini"
+        Dim OldSettingsFile As String = "BeltaraSMTP.old.ini"
         Dim SettingsWriter As StreamWriter = Nothing
         Try
             ' Keeps exactly one backup. An existing .old file is deleted first, because Rename

@@ -125,12 +125,10 @@ Partial Public Class MailManager
             Using SQLiteConn1 As New SQLiteConnection(Conn_Str)
                 SQLiteConn1.Open()
                 Dim SQLiteComm1 As SQLiteCommand = SQLiteConn1.CreateCommand
-                Dim SQLiteComm2 As SQLiteCommand = SQLiteConn1.CreateCommand
                 Dim SQLiteComm3 As SQLiteCommand = SQLiteConn1.CreateCommand
                 Dim IsDoubled As Boolean = False
                 Dim Failure As String = ""
                 SQLiteComm1.CommandTimeout = 5
-                SQLiteComm2.CommandTimeout = 5
                 SQLiteComm3.CommandTimeout = 5
                 SQLiteComm1.CommandText = "SELECT Count(*) from Users where UserName=@UserName"
                 SQLiteComm1.Parameters.AddWithValue("@UserName", EditUserTxt.Text.Replace("'", "").Replace(";", "") & "@" & SelectedDomain)
