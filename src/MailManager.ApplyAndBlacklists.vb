@@ -9,7 +9,7 @@ Partial Public Class MailManager
     Private Sub ApplyButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ApplyButton.Click
 
         Dim OldPOP3Port As Int32 = POP3Port
-        Dim _IPort As Int32 = 0
+        Dim ParsedPort As Int32 = 0
 
         ' Listen ports are joined with ";" in list order. An empty list leaves the previous
         ' SMTPPorts unchanged.
@@ -29,12 +29,12 @@ Partial Public Class MailManager
         End If
 
         Try
-            ' Non-numeric text throws here and the Catch runs with _IPort still 0. The range check
-            ' below then turns that 0 into 110.
+            ' Non-numeric text throws here and the Catch runs with ParsedPort still 0. The range
+            ' check below then turns that 0 into 110.
             POP3Port = POP3PortEntry.Text
-            Int16.TryParse(POP3Port, Globalization.NumberStyles.Integer, Nothing, _IPort)
+            Int16.TryParse(POP3Port, Globalization.NumberStyles.Integer, Nothing, ParsedPort)
         Catch
-            POP3PortEntry.Text = _IPort
+            POP3PortEntry.Text = ParsedPort
             POP3Port = POP3PortEntry.Text
         End Try
 

@@ -357,7 +357,7 @@ Partial Public Class MailManager
 
 
     Private Sub SaveSettings_Click(sender As Object, e As EventArgs) Handles SaveSettings.Click
-        Dim s As Integer = 0
+        Dim ParsedPort As Integer = 0
 
         Dim UsedBy As String = ""
 
@@ -396,9 +396,9 @@ Partial Public Class MailManager
             ' Non-numeric text makes CInt throw. The catch writes 0, and the range check below
             ' turns that into 110. For example, "abc" becomes 0 and then 110.
             POP3Port = CInt(POP3PortEntry.Text)
-            Int16.TryParse(POP3Port, Globalization.NumberStyles.Integer, Nothing, s)
+            Int16.TryParse(POP3Port, Globalization.NumberStyles.Integer, Nothing, ParsedPort)
         Catch
-            POP3PortEntry.Text = s
+            POP3PortEntry.Text = ParsedPort
             POP3Port = CInt(POP3PortEntry.Text)
         End Try
         ' Accepted ports are 1 through 65534. Anything else falls back to 110.

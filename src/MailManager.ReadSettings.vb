@@ -5,7 +5,7 @@ Partial Public Class MailManager
     Inherits Form
 
     Public Function Read_Settings() As Integer ' Reads settings from file
-        Dim LastPort, Success As Int32
+        Dim LastPort, ParsedPort As Int32
         Try
             If Dir(sINIFile, FileAttribute.Normal) = vbNullString Then
                 Return 1
@@ -48,11 +48,11 @@ Partial Public Class MailManager
         ' LastPort holds the port as read. The firewall rules below are rewritten only when the
         ' checks that follow change POP3Port.
         LastPort = POP3Port
-        Success = 0
+        ParsedPort = 0
         Try
-            Int16.TryParse(POP3Port, NumberStyles.Integer, Nothing, Success)
+            Int16.TryParse(POP3Port, NumberStyles.Integer, Nothing, ParsedPort)
         Catch
-            POP3PortEntry.Text = Success
+            POP3PortEntry.Text = ParsedPort
             POP3Port = POP3PortEntry.Text
         End Try
         ' Only ports 1 to 65534 are kept. Zero, negative or larger values fall back to 110.
@@ -340,15 +340,15 @@ Partial Public Class MailManager
             MyManagementPath.NamespacePath = "root\CIMV2"
             MyManagementPath.RelativePath = "Win32_service.Name='BeltaraSMTP'"
             Dim MyObj As New ManagementObject(MyManagementPath)
-            Dim OutParams As Object
+            Dim StartMode As Object
 
             ' WMI reports "Auto", which the combo box shows as "Automatic". Other modes are copied
             ' as they are. Text is written only when it differs.
-            OutParams = MyObj.GetPropertyValue("StartMode")
-            If OutParams.ToString.Trim = "Auto" And StartupMode.Text <> "Automatic" Then
+            StartMode = MyObj.GetPropertyValue("StartMode")
+            If StartMode.ToString.Trim = "Auto" And StartupMode.Text <> "Automatic" Then
                 StartupMode.Text = "Automatic"
-            ElseIf OutParams.ToString.Trim <> "Auto" And OutParams.ToString <> StartupMode.Text Then
-                StartupMode.Text = OutParams.ToString
+            ElseIf StartMode.ToString.Trim <> "Auto" And StartMode.ToString <> StartupMode.Text Then
+                StartupMode.Text = StartMode.ToString
 
             End If
         Catch
