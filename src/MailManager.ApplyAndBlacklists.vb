@@ -258,10 +258,10 @@ Partial Public Class MailManager
     End Sub
 
     ''' <summary>
-    ''' Runs on Click. It fills the editor fields from the first selected item, using its name,
-    ''' suffix and BLDirect columns.
+    ''' Fills the editor fields from the first selected item, using its name, suffix and BLDirect
+    ''' columns.
     ''' </summary>
-    Private Sub DNSBLList_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DNSBLList.Click
+    Private Sub DNSBLList_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DNSBLList.Click
 
         If DNSBLList.SelectedItems.Count <> 0 Then
             BLName.Text = DNSBLList.SelectedItems.Item(0).Text

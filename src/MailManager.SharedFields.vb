@@ -18,11 +18,7 @@ Partial Public Class MailManager
     ''' Defaults to loopback, so only the local machine is addressed until a domain is set.
     ''' </summary>
     Public Shared SMTPDomain As String = "127.0.0.1"
-    ''' <summary>
-    ''' Holds text: implicit conversion turns the Integer literal 25 into "25", so this line
-    ''' compiles only with Option Strict Off.
-    ''' </summary>
-    Public Shared SMTPPorts As String = 25I
+    Public Shared SMTPPorts As String = "25"
     Public Shared RequestSMTPAuthentication As Boolean = True
     Public Shared TLSEnabled As Boolean = False
     Public Shared SPFCheck As SPFCheckLevel = SPFCheckLevel.None
